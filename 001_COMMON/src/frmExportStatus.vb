@@ -1,0 +1,6 @@
+''' <summary>
+''' bw1 is set to report progress and accept cancellation requests.
+''' </summary>
+Public Class frmExportStatus
+
+End Class
