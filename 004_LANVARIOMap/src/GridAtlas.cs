@@ -5,7 +5,6 @@ using System.Windows.Forms;
 using MapInfo.Geometry;
 using MapInfo.Mapping;
 using MapInfo.Styles;
-using MapInfo.Data.XmlPdt;
 using System.Xml;
 using System.Xml.Schema;
 using MapInfo.Persistence;

@@ -14,6 +14,8 @@ using LANVARIO.Map.Manager;
 using LANVARIO.Map.Controls;
 using MapInfo.Engine;
 using Microsoft.Practices.EnterpriseLibrary.ExceptionHandling;
+using Point = System.Drawing.Point;
+using Rectangle = System.Drawing.Rectangle;
 
 namespace LANVARIO.Map
 {
@@ -704,7 +706,6 @@ namespace LANVARIO.Map
             map.AddAdornment(ScaleAdorn, _scaleBarControl);
         }
 
-        private delegate void RefrashLegendControl();
         public void RefreshLoadLegend()
         {
             // Invoke runs LoadLegend on the thread that owns legendControl, which lets this method

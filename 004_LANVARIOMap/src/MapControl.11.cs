@@ -5,7 +5,6 @@ namespace LANVARIO.Map
     using LANVARIO.Map.Controls;
     using LANVARIO.Map.Entities;
     using LANVARIO.Map.Manager;
-    using LANVARIO.Map.Utilities;
     using MapInfo.Mapping.Thematics;
     using LANVARIO.Map.View;
     using System;

@@ -11,7 +11,6 @@ using MapInfo.Geometry;
 using LANVARIO.Map.View;
 using LANVARIO.Map.Controls;
 using LANVARIO.Map.Entities;
-using LANVARIO.Map.Enums;
 using TALLENEX.Wiz.Context;
 using MapInfo.Mapping;
 using MapInfo.Tools;
@@ -22,7 +21,6 @@ using Label = MapInfo.Mapping.Label;
 using MapInfo.Engine;
 using System.Collections.Generic;
 using MapInfo.Styles;
-using LANVARIO.Map.Wizard.form;
 using System.Drawing.Printing;
 
 namespace LANVARIO.Map

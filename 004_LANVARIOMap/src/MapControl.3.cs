@@ -16,7 +16,6 @@ using MapInfo.Geometry;
 using MapInfo.Tools;
 using MapInfo.Styles;
 
-using TALLENEX.Wiz.Context;
 using MapInfo.Windows;
 using MapInfo.Windows.Dialogs;
 
@@ -26,14 +25,12 @@ using System.Xml;
 using LANVARIO.Map.Entities;
 using System.Reflection;
 using LANVARIO.Map.Controls;
-using LANVARIO.Map.Forms;
 using LANVARIO.Map.View;
-using MapInfo.Styles.ThematicRenderer;
 using Microsoft.Practices.EnterpriseLibrary.Logging;
 
-using N2Grid = LANVARIO.Map.Controls.Grid;
 using MapControl = MapInfo.Windows.Controls.MapControl;
 using TreeViewCheckMode = MapInfo.Windows.Controls.CheckMode;
+using Point = System.Drawing.Point;
 
 namespace LANVARIO.Map
 {

@@ -13,18 +13,15 @@ using MapInfo.Windows.Dialogs;
 using MapInfo.Mapping;
 using MapInfo.Styles;
 using MapInfo.Tools;
-using LANVARIO.Map.Colors;
 using LANVARIO.Map.Entities;
 using LANVARIO.Map.Events;
 using LANVARIO.Map.Manager;
 using WKFS.Wiz.Context;
-using LANVARIO.Map.Helpers;
 using LANVARIO.Map.Controls;
 using Microsoft.Practices.EnterpriseLibrary.Logging; 
 using Microsoft.Practices.EnterpriseLibrary.Data; 
 using Microsoft.Practices.EnterpriseLibrary.ExceptionHandling; 
-using LANVARIO.Map.Manager.SaveTreeLoadSave;
-using LANVARIO.Map.Controls.NonMapControls;
+using Font = System.Drawing.Font;
 namespace LANVARIO.Map
 {
     public partial class MapControl : UserControl

@@ -19,6 +19,8 @@ using System.Runtime.InteropServices;
 using System.Drawing.Drawing2D;
 using MapInfo.Windows.Dialogs;
 using LANVARIO.Windows.MACUI;
+using Point = System.Drawing.Point;
+using Rectangle = System.Drawing.Rectangle;
 
 namespace LANVARIO.Map
 {

@@ -15,14 +15,12 @@ using LANVARIO.Map.Entities;
 using MapInfo.Engine;
 using System.IO;
 using Microsoft.Practices.EnterpriseLibrary.Logging;
-using MapInfo.Tables.Metadata;
 using Microsoft.Practices.EnterpriseLibrary.ExceptionHandling;
 using MapInfo.Tools;
 using System.Text.RegularExpressions;
 using System.Security.AccessControl;
 using System.Data;
 using LANVARIO.Map.Controls;
-using MapInfo.Data.SearchExceptions;
 using MapInfo;
 using System.Linq;
 

@@ -4,7 +4,6 @@ using System.Drawing;
 using System.Windows.Forms;
 using Microsoft.Practices.EnterpriseLibrary.Logging;
 using System.Diagnostics;
-using LANVARIO.Map.Resources;
 using LANVARIO.Map.Controls;
 using MapInfo.Data;
 using MapInfo.Mapping;
@@ -15,15 +14,11 @@ using MapInfo.Styles;
 using MapInfo.Tools;
 using MapInfo.Windows.Controls;
 using MapInfo.Windows.Dialogs;
-using MapInfo.Data.PropertyProviders.Implementations;
 using LANVARIO.Map.Entities;
 using LANVARIO.Map.View;
 using LANVARIO.Map.Manager;
 using System.Xml.Serialization;
 using System.IO;
-using SYDALINWiz;
-using SYDALINWiz.BusinessLogic.BranchMap;
-using SYDALINWiz.DataObjects.BranchMap;
 
 namespace LANVARIO.Map
 {

@@ -13,7 +13,6 @@ using System.IO;
 using LANVARIO.Map.Controls;
 using LANVARIO.Map.Entities;
 using LANVARIO.Map.Manager;
-using LANVARIO.Map.Enum;
 
 namespace LANVARIO.Map
 {

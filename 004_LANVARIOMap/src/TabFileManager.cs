@@ -1373,7 +1373,7 @@ namespace LANVARIO.Map
             {
                 // Finds the features in layerAlias within a tolerance of 7 of the clicked point.
                 // Every feature found is deleted, not only the closest one.
-                SearchInfo searchInfo = MapInfo.Mapping.SearchInfoFactory.SearchNearest(MapControl.Map.Map,
+                SearchInfo searchInfo = MapInfo.Data.SearchInfoFactory.SearchNearest(MapControl.Map.Map,
                     new DPoint(point.X, point.Y), ((FeatureViewer)MapControl.Map.Map).GetDisplayCoordSys(), 7);
 
                 IResultSetFeatureCollection iResultFC = Session.Current.Catalog.Search(layerAlias, searchInfo);

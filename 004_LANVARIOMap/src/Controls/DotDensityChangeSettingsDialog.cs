@@ -1,7 +1,6 @@
 using System;
 using System.Drawing;
 using MapInfo.Mapping.Thematics;
-using LANVARIO.Windows.MapTools;
 using System.Windows.Forms;
 
 namespace LANVARIO.Map.Controls

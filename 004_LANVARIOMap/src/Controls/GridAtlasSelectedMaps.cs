@@ -1,5 +1,4 @@
 using LANVARIO.Map.Entities;
-using LANVARIO.Windows.MapTools;
 using System.Windows.Forms;
 
 namespace LANVARIO.Map.Controls

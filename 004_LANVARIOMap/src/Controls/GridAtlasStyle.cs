@@ -4,7 +4,6 @@ using System.Windows.Forms;
 using MapInfo.Styles;
 using System.Xml;
 using System.IO;
-using System.Windows;
 using System.Globalization;
 using LANVARIO.Map.Manager;
 using Microsoft.Practices.EnterpriseLibrary.ExceptionHandling;

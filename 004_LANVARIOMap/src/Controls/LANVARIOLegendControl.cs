@@ -2,7 +2,6 @@ using System;
 using System.Windows.Forms;
 using System.ComponentModel;
 using LANVARIO.Map;
-using TabbyLibrary;
 using System.Collections.Generic;
 
 using MapInfo.Mapping.Legends;

@@ -18,6 +18,7 @@ using System.IO;
 using System.Linq.Expressions;
 using Microsoft.Practices.EnterpriseLibrary.ExceptionHandling;
 using System.Globalization;
+using Label = System.Windows.Forms.Label;
 
 namespace LANVARIO.Map.Controls
 {

@@ -12,6 +12,7 @@ using LANVARIO.Map.Entities;
 using LANVARIO.Map.Manager;
 using System.Collections.Generic;
 using System.Linq.Expressions;
+using Label = System.Windows.Forms.Label;
 
 namespace LANVARIO.Map.Controls
 {

@@ -5,7 +5,6 @@ using System.Drawing;
 using System.Windows.Forms;
 using MapInfo.Engine;
 using MapInfo.Mapping;
-using MapInfo.L10N;
 using MapInfo.Mapping.Thematics;
 using MapInfo.Styles;
 

@@ -15,12 +15,9 @@ using MapInfo.Mapping;
 using MapInfo.Styles;
 using MapInfo.Geometry;
 
-using LANVARIO.Map.Config;
 using LANVARIO.Map.Entities;
 using LANVARIO.Map.Events;
 using LANVARIO.Map.Manager;
-using LANVARIO.Map.Utilities;
-using LANVARIO.Map.Views;
 
 using Microsoft.Practices.EnterpriseLibrary.ExceptionHandling;
 using Microsoft.Practices.EnterpriseLibrary.Logging;

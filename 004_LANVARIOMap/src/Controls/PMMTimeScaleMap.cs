@@ -14,7 +14,6 @@ using MapInfo.Styles;
 using System.Xml;
 using LANVARIO.Map.Entities;
 using LANVARIO.Map.Manager;
-using LANVARIO.CommonResources;
 using LANVARIO.Windows.MACUI;
 using System.Globalization;
 

@@ -3,11 +3,8 @@ using System.Collections.Generic;
 using System.Drawing;
 using System.Linq;
 using System.Windows.Forms;
-using LANVARIO.Logging.MessageLogs;
 using LANVARIO.Map.Entities;
 using LANVARIO.Map.Manager;
-using LANVARIO.Map.Utility.CommonUtility;
-using LANVARIO.Map.Constants;
 using Microsoft.Practices.EnterpriseLibrary.ExceptionHandling;
 
 namespace LANVARIO.Map.Controls

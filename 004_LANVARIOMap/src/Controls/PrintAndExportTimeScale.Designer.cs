@@ -1,7 +1,3 @@
-using LANVARIO.Code;
-using LANVARIO.Data;
-using LANVARIO.Map.DataAccessLibrary_BTC;
-using LANVARIO.UI;
 
 namespace LANVARIO.Map.Controls
 {

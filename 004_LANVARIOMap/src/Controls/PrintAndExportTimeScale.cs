@@ -1,7 +1,5 @@
 using Microsoft.Practices.EnterpriseLibrary.ExceptionHandling;
 using Microsoft.Practices.EnterpriseLibrary.Logging;
-using LANVARIO.Code;
-using LANVARIO.Data;
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -10,8 +8,6 @@ using System.Linq;
 using System.Reflection;
 using System.Windows.Forms;
 using MapInfo.Data;
-using LANVARIO.Map.DataAccessLibrary_BTC;
-using LANVARIO.UI;
 using System.Drawing.Printing;
 
 namespace LANVARIO.Map.Controls

@@ -4,7 +4,6 @@ using System.Xml;
 using System.Drawing;
 using System.Windows.Forms;
 using LANVARIO.Map.Manager;
-using LANVARIO.Map.Layers;
 using Microsoft.Practices.EnterpriseLibrary.ExceptionHandling;
 using MapInfo.Styles;
 

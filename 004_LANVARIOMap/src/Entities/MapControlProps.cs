@@ -1,4 +1,3 @@
-using LANVARIO.Map.Utils;
 
 using MapInfo.Data;
 using MapInfo.Engine;

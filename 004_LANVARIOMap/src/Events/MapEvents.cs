@@ -1,5 +1,3 @@
-using LANVARIO.Context.Query;
-using LANVARIO.Context.Entities;
 
 namespace LANVARIO.Map.Events
 {

@@ -11,6 +11,7 @@ using MapInfo.Geometry;
 using MapInfo.Mapping;
 using MapInfo.Styles;
 using LANVARIO.Map.Controls;
+using Point = System.Drawing.Point;
 
 #endregion
 

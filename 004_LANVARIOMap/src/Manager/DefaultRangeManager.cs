@@ -3,13 +3,14 @@ using System.Linq;
 using MapInfo.Mapping.Thematics;
 using MapInfo.Data;
 using MapInfo.Windows.Controls;
-using MapInfo.Mapping.Icons;
 using MapInfo.Styles;
 using LANVARIO.Map.Controls;
 using System.Windows.Forms;
 using System.Drawing;
 using LANVARIO.Map.Entities;
 using Microsoft.Practices.EnterpriseLibrary.Logging;
+using Button = System.Windows.Forms.Button;
+using CheckBox = System.Windows.Forms.CheckBox;
 
 
 namespace LANVARIO.Map.Manager

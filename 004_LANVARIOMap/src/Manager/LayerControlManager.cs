@@ -8,7 +8,6 @@ using Microsoft.Practices.EnterpriseLibrary.ExceptionHandling;
 using Microsoft.Practices.EnterpriseLibrary.Logging;
 using LANVARIO.Map.Controls;
 using LANVARIO.Map.Entities;
-using LANVARIO.Map.PremiumMapping;
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -20,7 +19,6 @@ using System.Windows.Forms;
 using Color = System.Drawing.Color;
 using MapInfo.Tools;
 using System.Windows.Forms.VisualStyles;
-using LANVARIO.Map.Licensing;
 
 namespace LANVARIO.Map.Manager
 {

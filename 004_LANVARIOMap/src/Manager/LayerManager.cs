@@ -6,7 +6,6 @@ using MapInfo.Data;
 using MapInfo.Engine;
 using MapInfo.Geometry;
 using MapInfo.Mapping;
-using MapInfo.Plugins.DataLocation;
 using MapInfo.Styles;
 using Microsoft.VisualBasic;
 using Microsoft.Practices.EnterpriseLibrary.Logging;

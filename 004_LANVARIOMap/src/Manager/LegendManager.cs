@@ -14,7 +14,6 @@ using LANVARIO.Map.Controls;
 using LANVARIO.Map.Entities;
 using Microsoft.Practices.EnterpriseLibrary.ExceptionHandling;
 using Microsoft.Practices.EnterpriseLibrary.Logging;
-using Microsoft.Practices.EnterpriseLibrary.Logging.Configuration;
 using Font = MapInfo.Styles.Font;
 using Point = System.Drawing.Point;
 using Rectangle = System.Drawing.Rectangle;

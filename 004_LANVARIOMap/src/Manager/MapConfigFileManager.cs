@@ -5,7 +5,6 @@ using System.Xml;
 using System.Reflection;
 using System.IO;
 using System.Text;
-using LANVARIO.Map.Utilities;
 
 namespace LANVARIO.Map.Manager
 {

@@ -14,7 +14,6 @@ using Microsoft.Practices.EnterpriseLibrary.ExceptionHandling;
 using System.IO;
 using System.Xml.Serialization;
 using System.Xml;
-using LANVARIO.Map.Entities.XMLHelper;
 
 namespace LANVARIO.Map.Manager
 {
@@ -871,7 +870,7 @@ namespace LANVARIO.Map.Manager
                     // The message is shown from the data layer, and the error table is still
                     // returned afterwards. Callers therefore receive a table whose first column is
                     // "error" rather than data.
-                    MapInfo.Windows.MessageBox.Show(tractInfoSet.Tables[0].Rows[0][0].ToString());
+                    System.Windows.Forms.MessageBox.Show(tractInfoSet.Tables[0].Rows[0][0].ToString());
                 }
             }
             catch (Exception ex)

@@ -6,7 +6,6 @@ using MapInfo.Styles;
 using MapInfo.Windows.Dialogs;
 using Microsoft.Practices.EnterpriseLibrary.ExceptionHandling;
 using LANVARIO.Map.Controls;
-using LANVARIO.Map.Model;
 using System;
 using System.Collections.Generic;
 using System.Data;

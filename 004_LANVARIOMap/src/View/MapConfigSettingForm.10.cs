@@ -12,7 +12,6 @@ using System.Data.SqlClient;
 using MapInfo.Data;
 using MapInfo.Engine;
 using MapInfo.Mapping;
-using MapInfo.Mapping.Statistics;
 using MapInfo.Mapping.Thematics;
 using MapInfo.Styles;
 using MapInfo.Windows.Dialogs;

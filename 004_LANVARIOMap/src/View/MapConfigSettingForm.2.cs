@@ -4,7 +4,6 @@ using Microsoft.Practices.EnterpriseLibrary.ExceptionHandling;
 using LANVARIO.Map.Controls;
 using LANVARIO.Map.Entities;
 using LANVARIO.Map.Manager;
-using TreeControl;
 using MapInfo.Data;
 
 

@@ -2,7 +2,6 @@ using LANVARIO.Map;
 using System;
 using System.Linq;
 using System.Windows.Forms;
-using TALLENEX.Wiz.Context;
 
 namespace LANVARIO.Map.View
 {

@@ -1,7 +1,6 @@
 using LANVARIO.Map.Controls;
 using LANVARIO.Map.Entities;
 using LANVARIO.Map.Manager;
-using LANVARIO.Map.Utility;
 using Microsoft.Practices.EnterpriseLibrary.Logging;
 using System;
 using System.Collections.Generic;
@@ -89,11 +88,6 @@ namespace LANVARIO.Map.View
         public MapConfigurationManager ConfigurationManager
         {
             get { return _mapConfigManager; }
-        }
-
-        private enum SmallClear
-        {
-            Cross, Minimize, ResizeCross, ResizeMinimize
         }
 
         private Dictionary<SmallClear, bool> _smallClearButton = new Dictionary<SmallClear, bool>();

@@ -17,13 +17,13 @@ using MapInfo.Windows.Controls;
 using MapInfo.Styles;
 
 using LANVARIO.Map.Controls;
-using LANVARIO.Map.Interface;
 using LANVARIO.Map.Manager;
 using LANVARIO.Map.Entities;
 using Microsoft.Practices.EnterpriseLibrary.Logging;
 using Microsoft.Practices.EnterpriseLibrary.ExceptionHandling;
 using System.IO;
 using System.Xml.Serialization;
+using Button = System.Windows.Forms.Button;
 namespace LANVARIO.Map.Features.Custom_Coordinates
 {
     /// <summary>
