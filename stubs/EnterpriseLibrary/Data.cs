@@ -73,6 +73,7 @@ namespace Microsoft.Practices.EnterpriseLibrary.Data
         {
             DbCommand run = OpenCommand(command);
             using (run.Connection)
+            using (run)
             {
                 return run.ExecuteScalar();
             }
@@ -82,6 +83,7 @@ namespace Microsoft.Practices.EnterpriseLibrary.Data
         {
             DbCommand run = OpenCommand(command);
             using (run.Connection)
+            using (run)
             {
                 return run.ExecuteNonQuery();
             }

@@ -14,6 +14,7 @@ using Microsoft.Practices.EnterpriseLibrary.ExceptionHandling;
 using System.IO;
 using System.Xml.Serialization;
 using System.Xml;
+using SqlBulkCopy = SqlServerReplacement.SqlBulkCopy;
 
 namespace LANVARIO.Map.Manager
 {
