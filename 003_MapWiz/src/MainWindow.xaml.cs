@@ -151,7 +151,7 @@ namespace MapWiz
                 {
                     // An empty name means SaveMapOrPrintLayout decides where the map goes. Closing
                     // then continues because e.Cancel is left false.
-                    map1.SaveMapOrPrintLayout(string.Empty, SavedMapType.Map);
+                    map1.SaveMapOrPrintLayout(string.Empty, SavedMapType.SavedMap);
                     
                 }
                 else if (result == MessageBoxResult.No)
@@ -168,7 +168,7 @@ namespace MapWiz
                 // The current map is saved under the temp name and flagged as temporary (1) before
                 // IsMapChanged is asked. The comparison and the later renames depend on this
                 // snapshot existing.
-                map1.tempSavedMapID = map1.SaveMapOrPrintLayout("Maps\\" + map1.tmpSavedMapName, SavedMapType.Map);
+                map1.tempSavedMapID = map1.SaveMapOrPrintLayout("Maps\\" + map1.tmpSavedMapName, SavedMapType.SavedMap);
                 map1.SetMapAsTempMap(map1.tempSavedMapID, 1);
                 map1.DisplaySavedMapList();
                 if (map1.IsMapChanged())
@@ -303,12 +303,12 @@ namespace MapWiz
             {
                 MapWizContext context = GetMapWizContext();
 
-                // LAR files and peer files share the same file dialog. Peer files also get
-                // restricted paths and a fixed start folder.
-                if (e.Type == DialogType.OpenLAR || e.Type == DialogType.OpenPeerFile)
+                // LAR files and custom coordinate files share the same file dialog. Custom
+                // coordinate files also get restricted paths and a fixed start folder.
+                if (e.Type == DialogType.LAR || e.Type == DialogType.CustomCoordinate)
                 {
                     FileDialog fileDialog = new FileDialog(context);
-                    if (e.Type == DialogType.OpenPeerFile)
+                    if (e.Type == DialogType.CustomCoordinate)
                     {
                        fileDialog.ViewModel.RestrictedPaths.Add("Peer Data");
                         fileDialog.ViewModel.InitialFolder = "Bank Data\\Mortgage 2004";
@@ -326,7 +326,7 @@ namespace MapWiz
                     {
                     }
                 }
-                else if (e.Type == DialogType.OpenMap)
+                else if (e.Type == DialogType.Map)
                 {
                     WKFS.CRAWiz.UI.MapDialog.MapDialog mDlg = new WKFS.CRAWiz.UI.MapDialog.MapDialog(context);
 

@@ -98,7 +98,7 @@ namespace MapWiz
             {
                 // Failures are logged and shown to the user instead of propagating out of the menu
                 // handler.
-                TALLENEX.Wiz.Logging.LogWriterInstances.ApplicationLogWriter.LogError(ex);
+                WKFS.Wiz.Logging.LogWriterInstances.ApplicationLogWriter.LogError(ex);
                 MessageBox.Show(ex.Message);
             }
         }
@@ -376,7 +376,7 @@ namespace MapWiz
                 // The shared manager's connection string is reassigned before every query, so it
                 // always follows the current map's setting.
                 SQLDBManager.Instance.ConnectionString = _map.DefaultConnectionString;
-                String[] years = SQLDBManager.Instance.GetActivityYears(censusYear);
+                String[] years = (String[])SQLDBManager.Instance.GetActivityYears(censusYear).ToArray(typeof(String));
                 foreach (string year in years)
                 {
                     // A null year becomes empty text, so no menu item carries null Text.

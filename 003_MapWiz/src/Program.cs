@@ -1,5 +1,5 @@
 using MapWiz.Helpers;
-using TALLENEX.Wiz.Logging;
+using WKFS.Wiz.Logging;
 
 namespace MapWiz
 {

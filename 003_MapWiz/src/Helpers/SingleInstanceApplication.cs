@@ -1,6 +1,6 @@
 using System.Windows;
 using MapWiz.Helpers;
-using TALLENEX.Wiz.Logging;
+using WKFS.Wiz.Logging;
 
 
 namespace MapWiz.Helpers
