@@ -527,6 +527,7 @@ namespace MapInfo.Persistence
                 layer.Enabled = (bool)element.Attribute("enabled");
                 map.Layers.Insert(map.Layers.Count, layer);
             }
+            if (root.Attribute("zoom") == null) return;
             map.SetView(new DPoint((double)root.Attribute("x"), (double)root.Attribute("y")), map.GetDisplayCoordSys(),
                 new Distance((double)root.Attribute("zoom"), (DistanceUnit)Enum.Parse(typeof(DistanceUnit), (string)root.Attribute("unit"))));
         }

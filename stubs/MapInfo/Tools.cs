@@ -17,7 +17,7 @@ namespace MapInfo.Tools
     public enum DeleteDuplicateNodesMode { }
     public enum EditMode { }
     public enum MoveDuplicateNodesMode { }
-    public enum ToolStatus { Start, From, To, Done, Cancel }
+    public enum ToolStatus { From, To, Done, Cancel }
 
     public interface IViewer { }
     public interface IMapToolProperties { }
