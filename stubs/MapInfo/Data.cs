@@ -1,11 +1,12 @@
 // Stand-in for the GIS engine that 004 is written against: its data side (namespaces MapInfo.Data,
 // MapInfo.Engine, MapInfo.FeatureProcessing, MapInfo.Persistence). It is a plain stand-in that
 // lets the project's code run, written from 004's calls alone. What it does: the session's catalog
-// holds the tables that are opened or created and finds them by alias; a table holds the features
-// inserted into it, gives each a key and raises RowInsertedEvent; selections hold the result sets
-// added to them; a workspace is saved as a small XML list of the map's view and feature layers and
-// loaded back. What it doesn't do: it reads no map file (a table opened from a path is empty), and
-// it runs no query: MI SQL commands and catalog searches return an empty result of the right type.
+// holds the tables that are opened or created and finds them by alias, then by name; a table holds
+// the features inserted into it, gives each a key and raises RowInsertedEvent; selections hold the
+// result sets added to them; a workspace is saved as a small XML list of the map's view and feature
+// layers and loaded back. What it doesn't do: it reads no map file (a table opened from a path is
+// empty), and it runs no query: MI SQL commands and catalog searches return an empty result of the
+// right type.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -310,7 +311,8 @@ namespace MapInfo.Data
 
         public NamedConnectionInfoCollection NamedConnections { get; private set; }
         public IEnumerator GetEnumerator() { return tables.ToList().GetEnumerator(); }
-        public Table GetTable(string alias) { return tables.Find(t => string.Equals(t.Alias, alias, StringComparison.OrdinalIgnoreCase)); }
+        public Table GetTable(string alias) { return Named.Find(tables, alias, t => t.Alias, t => t.TableInfo.Description); }
+        Table ByAlias(string alias) { return tables.Find(t => string.Equals(t.Alias, alias, StringComparison.OrdinalIgnoreCase)); }
 
         // A table takes the place of an open one of the same alias.
         public Table CreateTable(TableInfo tableInfo)
@@ -341,7 +343,7 @@ namespace MapInfo.Data
 
         public void CloseTable(string alias)
         {
-            Table table = GetTable(alias);
+            Table table = ByAlias(alias);
             if (table != null) table.Close();
         }
 
