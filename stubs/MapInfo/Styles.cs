@@ -21,7 +21,6 @@ namespace MapInfo.Styles
     public enum TextEffect { None = 0, Normal = 0, Transparent = 0, Box = 1, Halo = 2, Outlined = 2, Highlighted = 3 }
     public enum LineWidthUnit { Point, Pixel }
     public enum StyleStringType { MapBasic, Binary, Custom, Major }
-    public enum PatternStyle { }
 
     public abstract class Style
     {
@@ -49,7 +48,6 @@ namespace MapInfo.Styles
     {
         public SimpleLineStyle() : this(new LineWidth(1, LineWidthUnit.Pixel), 2, System.Drawing.Color.Black) { }
         public SimpleLineStyle(int pattern) : this(new LineWidth(1, LineWidthUnit.Pixel), pattern, System.Drawing.Color.Black) { }
-        public SimpleLineStyle(PatternStyle pattern) : this((int)pattern) { }
         public SimpleLineStyle(LineWidth width, int pattern, Color color) { Width = width; Pattern = pattern; Color = color; }
         public LineWidth Width { get; set; }
         public int Pattern { get; private set; }
