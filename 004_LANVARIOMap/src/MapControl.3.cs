@@ -153,7 +153,7 @@ namespace LANVARIO.Map
                 pmmTimeScaleMaps = null;
 
                 ClearBranchMappingWizard();
-                AddDefaultLayer();
+                _tabFileManager.CreateThematicLayer();
                 AddAutoLabelSource();
                 DisplaySavedMapList();
                 DisplaySavedMapName("Map1");
@@ -327,7 +327,7 @@ namespace LANVARIO.Map
                 }
                 else
                 {
-                    SetLarFilterText();
+                    SetCurrentLARFilterText();
                     // Config settings saved per user in the database take priority. The
                     // mapconfig.xml file beside the executable is used only when no stored
                     // settings exist or they could not be parsed.
@@ -374,7 +374,7 @@ namespace LANVARIO.Map
                     {
                         ThemeManager.Instance._customCoordinate = new OptionCustomCoordinate(this);
                     }
-                    MonitorLabelSources();
+                    AddAutoLabelSource();
                 }
                 if (MapToolControl != null)
                 {
@@ -543,7 +543,7 @@ namespace LANVARIO.Map
                 {
                     CustomAreaRefreshMap(DefaultCensusYear, DefaultActivityYear);
                 }
-                SetLarFilterText();
+                SetCurrentLARFilterText();
                 
 
                 if (isViewEntireMapAreaChange)

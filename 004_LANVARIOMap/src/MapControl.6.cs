@@ -523,7 +523,7 @@ namespace LANVARIO.Map
                     this.CustomAreaRefreshMap(this.DefaultCensusYear, this.DefaultActivityYear);
                 }
 
-                SetLarFilterText();
+                SetCurrentLARFilterText();
 
                 // Time-scale controls are re-enabled and their date list refilled only when that
                 // control has been created.

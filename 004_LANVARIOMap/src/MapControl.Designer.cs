@@ -409,7 +409,7 @@ namespace LANVARIO.Map
             this.mapConfigSettingForm1.CensusYear = this.DefaultLar.CensusYear;
             this.mapConfigSettingForm1.StartThreadsForDataTree(this.DefaultCensusYear);
             this.SaveLastSetting();
-            SetLarFilterText();
+            SetCurrentLARFilterText();
 
             return true;
         }
@@ -442,7 +442,7 @@ namespace LANVARIO.Map
             this.mapConfigSettingForm1.CensusYear = this.DefaultCensusYear;
             this.mapConfigSettingForm1.StartThreadsForDataTree(this.DefaultCensusYear);
             this.SaveLastSetting();
-            SetLarFilterText();
+            SetCurrentLARFilterText();
 
             return true;
         }

@@ -187,7 +187,7 @@ namespace LANVARIO.Map
                         IsStdTheme = true;
                     }
                     _tabFileManager.ApplyMapSettingsOnMap(applyMapSettings, IsStdTheme);
-                    SetDefaultMapTool();
+                    LoadDefaultActiveMapTool();
                     #region Handle, If 'Data File Item:' is selected
                     //----Added this check to find out if PMMSplitContanire is open
                     if (showSpliContainer)
