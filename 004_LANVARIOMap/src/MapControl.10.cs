@@ -840,7 +840,7 @@ namespace LANVARIO.Map
                     oRect.Height = oRangeLegendFrame.Height;
                     oRangeLegendFrame.Draw(oGraph, oRect, ptOrigin);
 
-                    lanvarioLegendTheme.Add(new LanvarioLegendItem(img, String.Empty));
+                    lanvarioLegendTheme.Add(new LanvarioSideLegendItem(img, String.Empty));
                     this.Update();
                     return true;
                 }

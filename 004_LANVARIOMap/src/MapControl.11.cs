@@ -429,7 +429,7 @@ namespace LANVARIO.Map
                 {
                     foreach (var item in images)
                     {
-                        map_LANVARIOLegendPieTheme.Add(new LanvarioLegendItem(item, string.Empty));
+                        map_LANVARIOLegendPieTheme.Add(new LanvarioSideLegendItem(item, string.Empty));
                     }
                     // The pie panel goes below whichever of range and overlay were shown, and the
                     // main legend goes below the pie panel.
@@ -495,7 +495,7 @@ namespace LANVARIO.Map
             {
                 result = true;
                 map_LANVARIOLegendDotDenstiyTheme.Clear();
-                map_LANVARIOLegendDotDenstiyTheme.Add(new LanvarioLegendItem(image, string.Empty));
+                map_LANVARIOLegendDotDenstiyTheme.Add(new LanvarioSideLegendItem(image, string.Empty));
                 if (isFirstTimeSetLayoutForLegend)
                 {
                     // The dot panel stacks under the last shown panel in range, overlay, pie

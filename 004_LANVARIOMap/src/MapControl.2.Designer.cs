@@ -63,7 +63,7 @@ namespace LANVARIO.Map
                 {
                     if (LastActivityYear != ActivityYear)
                     {
-                        if (CustomLabelHelper.Instance.StateOfForm.Type == AreaType.National)
+                        if (CustomLabelHelper.Instance.StateOfForm.Type == AreaType.State)
                         {
                             isViewEntireMapAreaChange = false;
                             return;

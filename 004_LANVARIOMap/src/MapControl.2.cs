@@ -12,7 +12,7 @@ using LANVARIO.Map.View;
 using LANVARIO.Map.Controls;
 using LANVARIO.Map.Entities;
 using LANVARIO.Map.Enums;
-using TALLENEX.Wiz.Context;
+using WKFS.Wiz.Context;
 using MapInfo.Mapping;
 using MapInfo.Tools;
 using ListViewItem = System.Windows.Forms.ListViewItem;
@@ -844,7 +844,7 @@ namespace LANVARIO.Map
         /// </summary>
         public UdfDefinition UdfDef { get; set; }
 
-        public System.Collections.ObjectModel.Collection<TALLENEX.Wiz.Context.Filter> DefaultFilterCollection { get; set; }
+        public System.Collections.ObjectModel.Collection<WKFS.Wiz.Context.Filter> DefaultFilterCollection { get; set; }
 
         /// <summary>
         /// Gets or sets the branch locations.
@@ -869,7 +869,7 @@ namespace LANVARIO.Map
         /// <summary>
         /// Gets or sets the last LAR Info.
         /// </summary>
-        internal System.Collections.ObjectModel.Collection<TALLENEX.Wiz.Context.Filter> LastFilterCollection { get; set; }
+        internal System.Collections.ObjectModel.Collection<WKFS.Wiz.Context.Filter> LastFilterCollection { get; set; }
 
         /// <summary>
         /// Gets or sets the last LAR Info.

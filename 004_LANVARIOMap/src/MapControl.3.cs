@@ -124,7 +124,7 @@ namespace LANVARIO.Map
                 SimpleInterior noBrushInterior = new SimpleInterior();
                 noBrushInterior.Transparent = true;
                 // Any unit other than Pixel falls back to Point.
-                LineWidthUnit linewidthUnit = (LANVARIO.Map.Manager.ThemeManager.Instance.MapControl.DefaultGridBorderStyle.LineWidthUnitType == LineWidthUnits.Pixel) ? LineWidthUnit.Pixel : LineWidthUnit.Point;
+                LineWidthUnit linewidthUnit = (LANVARIO.Map.Manager.ThemeManager.Instance.MapControl.DefaultGridBorderStyle.LineWidthUnitType == (int)LineWidthUnit.Pixel) ? LineWidthUnit.Pixel : LineWidthUnit.Point;
                 var areaStyle = new AreaStyle(new SimpleLineStyle(
                  new LineWidth(LANVARIO.Map.Manager.ThemeManager.Instance.MapControl.DefaultGridBorderStyle.LineWidth, linewidthUnit),
                  LANVARIO.Map.Manager.ThemeManager.Instance.MapControl.DefaultGridBorderStyle.LineStyle, borderLineColor),

@@ -58,9 +58,9 @@ namespace LANVARIO.Map
         /// stored or the stored XML cannot be deserialized. Failures go to the exception policy, so
         /// callers must handle a null result.
         /// </summary>
-        private TitleLayoutValue GetTitleLayoutValue(Int32 savedMapID, PrintLayoutKeys layoutKey)
+        private LANVARIO.Map.Controls.MapPrintLayout.TitleLayoutValue GetTitleLayoutValue(Int32 savedMapID, PrintLayoutKeys layoutKey)
         {
-            TitleLayoutValue titleLayoutValue = null;
+            LANVARIO.Map.Controls.MapPrintLayout.TitleLayoutValue titleLayoutValue = null;
 
             string printLayoutSettingsFromDB = SQLDBManager.Instance.GetPrintLayoutSettingsFromDB(savedMapID, layoutKey);
             if (!string.IsNullOrEmpty(printLayoutSettingsFromDB))
@@ -72,10 +72,10 @@ namespace LANVARIO.Map
                 {
                     try
                     {
-                        XmlSerializer xmlSerializer = new XmlSerializer(typeof(TitleLayoutValue));
+                        XmlSerializer xmlSerializer = new XmlSerializer(typeof(LANVARIO.Map.Controls.MapPrintLayout.TitleLayoutValue));
                         // On a parse failure the catch below leaves titleLayoutValue null rather
                         // than returning a partial object.
-                        titleLayoutValue = (TitleLayoutValue)xmlSerializer.Deserialize(stream);
+                        titleLayoutValue = (LANVARIO.Map.Controls.MapPrintLayout.TitleLayoutValue)xmlSerializer.Deserialize(stream);
                     }
                     catch (Exception ex)
                     {

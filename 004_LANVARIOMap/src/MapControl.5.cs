@@ -451,12 +451,12 @@ namespace LANVARIO.Map
                 {
                     try
                     {
-                        // The sender's parent chain (TableLayoutPanel, LanvarioLegendItem,
-                        // TableLayoutPanel) is walked up to the legend control that gets moved as
+                        // The sender's parent chain (LanvarioSideLegendItem, TableLayoutPanel)
+                        // is walked up to the legend control that gets moved as
                         // a whole. If any link has a different type, the "as" cast yields null,
                         // the next member access throws, and the empty catch leaves
                         // controlUnderDrag as it was.
-                        controlUnderDrag = ((((sender as PictureBox).Parent as TableLayoutPanel).Parent as LanvarioLegendItem).Parent as TableLayoutPanel).Parent;
+                        controlUnderDrag = (((sender as PictureBox).Parent as LanvarioSideLegendItem).Parent as TableLayoutPanel).Parent;
                     }
                     catch { ; }
                 }
@@ -467,7 +467,7 @@ namespace LANVARIO.Map
                 {
                     try
                     {
-                        controlUnderDrag = ((((sender as System.Windows.Forms.Label).Parent as TableLayoutPanel).Parent as LanvarioLegendItem).Parent as TableLayoutPanel).Parent;
+                        controlUnderDrag = (((sender as System.Windows.Forms.Label).Parent as LanvarioSideLegendItem).Parent as TableLayoutPanel).Parent;
                     }
                     catch { ; }
                 }

@@ -386,7 +386,7 @@ namespace LANVARIO.Map
                 _toolTipForFilterLabel.Dispose(); 
             }
 
-            _toolTipForFilterLabel = new ToolTip();
+            _toolTipForFilterLabel = new LANVARIO.Map.Controls.ToolTip();
             _toolTipForFilterLabel.ShowAlways = true;
 
 
@@ -811,7 +811,7 @@ namespace LANVARIO.Map
             FeatureLayer fLayer =  LANVARIO.Map.Manager.ThemeManager.Instance.MapControl.Map.Map.Layers[strLayerAlias] as FeatureLayer;
 
            
-            if (premiumMapType == PremiumMapType.BranchLocation)
+            if (premiumMapType == PremiumMapType.Branch)
             {
                 RemoveTimeScaleMap(fLayer, strLayerAlias);
                 
@@ -952,7 +952,7 @@ namespace LANVARIO.Map
         {
             try
             {
-                if (_PMMType == PremiumMapType.BranchLocation)
+                if (_PMMType == PremiumMapType.Branch)
                 {
                      
                     lblHeader.Text = "Location Maps";

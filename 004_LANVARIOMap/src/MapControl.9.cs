@@ -58,7 +58,7 @@ namespace LANVARIO.Map
                     AssessmentFileName += node.Name;
                 });
 
-                if (Dialog.DialogType == DialogType.Print)
+                if (Dialog.DialogType == PrintExportType.Print)
                 {
                     bool isFirstPrint = false;
                     ThemeManager.Instance.SendToBackCTL.Clear();
@@ -300,7 +300,7 @@ namespace LANVARIO.Map
             if (Dialog.ShowDialog() == DialogResult.OK)
             {
                 EnableDisableControls(false);
-                if (Dialog.DialogType == DialogType.Print)
+                if (Dialog.DialogType == PrintExportGridAtlasType.Print)
                 {
                     bool isFirstPrint = false;
 
@@ -541,7 +541,7 @@ namespace LANVARIO.Map
                             ThemeManager.Instance.isMultiplePrint = false;
                         }
 
-                        if (ThemeManager.Instance.MapControl.SlidebarStyle == SlidebarStyle.MonthStyle)
+                        if (ThemeManager.Instance.MapControl.SlidebarStyle == SlidebarStyle.SingleYear)
                         {
                             // Month maps are printed in month order, and quarter maps by year and
                             // then quarter. This way the batch output follows the calendar
@@ -572,7 +572,7 @@ namespace LANVARIO.Map
                     }
                 }
 
-                if (Dialog.DialogType == DialogType.Print)
+                if (Dialog.DialogType == PrintExportTimeScaleType.Print)
                 {
                     bool isFirstPrint = false;
                     pmmTimeScaleMaps.DisableEnableControls(false);
@@ -585,7 +585,7 @@ namespace LANVARIO.Map
                             WaitForResponse();
                             ThemeManager.Instance.LANVARIOLegendPieThemeImage = null;
 
-                            if (ThemeManager.Instance.MapControl.SlidebarStyle == SlidebarStyle.MonthStyle)
+                            if (ThemeManager.Instance.MapControl.SlidebarStyle == SlidebarStyle.SingleYear)
                             {
                                 pmmTimeScaleMaps.TimeScaleLARDataByMonth(node.Month, true);
                                 CurrentAssessmentFileName = node.MonthName;
@@ -685,7 +685,7 @@ namespace LANVARIO.Map
                         // the batch. Nothing is restored if none was recorded.
                         if (Dialog.LastSelectedTimeScaleOnMap != null)
                         {
-                            if (ThemeManager.Instance.MapControl.SlidebarStyle == SlidebarStyle.MonthStyle)
+                            if (ThemeManager.Instance.MapControl.SlidebarStyle == SlidebarStyle.SingleYear)
                                 pmmTimeScaleMaps.TimeScaleLARDataByMonth(Dialog.LastSelectedTimeScaleOnMap.Month, true);
                             else
                                 pmmTimeScaleMaps.TimeScaleLARDataByQuater(Dialog.LastSelectedTimeScaleOnMap.Quarter, Dialog.LastSelectedTimeScaleOnMap.Year, true);
@@ -703,7 +703,7 @@ namespace LANVARIO.Map
                         foreach (TimeScaleSelectedMaps node in Dialog.SelectedTimeScaleForPrintOrExport)
                         {
                             WaitForResponse();
-                            if (ThemeManager.Instance.MapControl.SlidebarStyle == SlidebarStyle.MonthStyle)
+                            if (ThemeManager.Instance.MapControl.SlidebarStyle == SlidebarStyle.SingleYear)
                             {
                                 pmmTimeScaleMaps.TimeScaleLARDataByMonth(node.Month, true);
                                 CurrentAssessmentFileName = node.MonthName;
@@ -734,7 +734,7 @@ namespace LANVARIO.Map
                         pmmTimeScaleMaps.DisableEnableControls(true);
                         if (Dialog.LastSelectedTimeScaleOnMap != null)
                         {
-                            if (ThemeManager.Instance.MapControl.SlidebarStyle == SlidebarStyle.MonthStyle)
+                            if (ThemeManager.Instance.MapControl.SlidebarStyle == SlidebarStyle.SingleYear)
                                 pmmTimeScaleMaps.TimeScaleLARDataByMonth(Dialog.LastSelectedTimeScaleOnMap.Month, true);
                             else
                                 pmmTimeScaleMaps.TimeScaleLARDataByQuater(Dialog.LastSelectedTimeScaleOnMap.Quarter, Dialog.LastSelectedTimeScaleOnMap.Year, true);

@@ -16,7 +16,7 @@ using LANVARIO.Map.Manager;
 using LANVARIO.Map.Managers;
 using System.ComponentModel;
 using MapInfo.Tools;
-using TALLENEX.Wiz.Context;
+using WKFS.Wiz.Context;
 using System.Drawing;
 using LANVARIO.Map.Controls.Dialog;
 using System.Windows.Forms;
@@ -700,8 +700,8 @@ namespace LANVARIO.Map
                         SlidebarStyle = setting.SlidebarStyle;
                         pmmTimeScaleMaps.SelectedTimeScaleValue = setting.SelectedTimeScaleValue;
 
-                        // Any style other than AsOfMonth is restored by quarter and year.
-                        if (SlidebarStyle == RangeType.AsOfMonth)//as of month
+                        // Any style other than SingleYear is restored by quarter and year.
+                        if (SlidebarStyle == SlidebarStyle.SingleYear)//as of month
                         {
                             pmmTimeScaleMaps.RestoreTimeScaleDataByMonth(selectedTimeScale.Month);
                         }

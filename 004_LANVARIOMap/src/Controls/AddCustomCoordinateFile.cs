@@ -10,7 +10,7 @@ using System.Windows.Forms;
 using Microsoft.Practices.EnterpriseLibrary.Data;
 using Microsoft.Practices.EnterpriseLibrary.ExceptionHandling;
 using Microsoft.Practices.EnterpriseLibrary.Logging;
-using TALLENEX.Wiz.Context;
+using WKFS.Wiz.Context;
 using LANVARIO.Map.Events;
 using LANVARIO.Map.Manager;
 using MapInfo.Mapping;
@@ -135,7 +135,7 @@ namespace LANVARIO.Map.Controls
                 DataTable dtCustomCoordinate = null;
                 CoustomCoordinateFileId = Guid.NewGuid().ToString();
                 string style = string.Empty;
-                if (_coordinateFileType == CoordinateFileType.CustomCoordinateFile)
+                if (_coordinateFileType == CoordinateFileType.Custom)
                 {
                     // FontForeColor is an "R,G,B" string, and at least three parts are needed. For
                     // example, "255, 0, 0" trims to red; any further parts are ignored.

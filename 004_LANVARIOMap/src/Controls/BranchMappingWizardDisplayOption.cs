@@ -105,25 +105,25 @@ namespace LANVARIO.Map.Controls
 
             if (chlLabelBy.Items.Count <= 0)
             {
-                List<LABELBY> colorByList = new List<LABELBY>();
-                LABELBY colorBy = new LABELBY();
+                List<COLORBY> colorByList = new List<COLORBY>();
+                COLORBY colorBy = new COLORBY();
 
                 //DISPLAY: To be Use on Combobox and Grid, VALUE: DatabaseTable ColumnName
                 colorBy.DISPLAY = "Branch";
                 colorBy.VALUE = "BranchName";
                 colorByList.Add(colorBy);
 
-                colorBy = new LABELBY();
+                colorBy = new COLORBY();
                 colorBy.DISPLAY = "Institution";
                 colorBy.VALUE = "Name";
                 colorByList.Add(colorBy);
 
-                colorBy = new LABELBY();
+                colorBy = new COLORBY();
                 colorBy.DISPLAY = "Holding Co.";
                 colorBy.VALUE = "H_Name";
                 colorByList.Add(colorBy);
 
-                colorBy = new LABELBY();
+                colorBy = new COLORBY();
                 colorBy.DISPLAY = "Bank Type";
                 colorBy.VALUE = "BanktypeText";
                 colorByList.Add(colorBy);
@@ -1140,7 +1140,7 @@ namespace LANVARIO.Map.Controls
         #endregion End OK Button Event
         private void chlLabelBy_SelectedIndexChanged(object sender, EventArgs e)
         {
-            ThemeManager.Instance.labelByValue = ((LABELBY)chlLabelBy.Items[chlLabelBy.SelectedIndex]).VALUE;
+            ThemeManager.Instance.labelByValue = ((COLORBY)chlLabelBy.Items[chlLabelBy.SelectedIndex]).VALUE;
         }
 
         /// <summary>

@@ -1977,7 +1977,7 @@ namespace LANVARIO.Map.Controls
                                 {
                                     DRect r = new DRect(l.Geometry.Bounds.x1, l.Geometry.Bounds.y1, l.Geometry.Bounds.x2, l.Geometry.Bounds.y2);
                                     Rectangle rect = new Rectangle(this.MapControl.Map.Map.GetDisplayCoordSys(), r);
-                                    CompositeStyle cs = new CompositeStyle(new AreaStyle(new SimpleLineStyle(new PatternStyle()),new SimpleInterior(0, Color.Transparent)));
+                                    CompositeStyle cs = new CompositeStyle(new AreaStyle(new SimpleLineStyle(),new SimpleInterior(0, Color.Transparent)));
                                     Feature f = new Feature(rect, cs);
                                     MapInfo.Data.Key k = infoTipslayer.Table.InsertFeature(f);
                                     // The inserted row is looked up again by its MI_Key, so

@@ -68,7 +68,7 @@ namespace LANVARIO.Map.Controls
 
     private delegate void SetTextCallback();
 
-    public int Add(LanvarioLegendItem item)
+    public int Add(LanvarioSideLegendItem item)
     {
       _itemCount = this.AddRow(item, item.Caption.Text);
       Title = item.Caption.Text;
@@ -108,42 +108,7 @@ namespace LANVARIO.Map.Controls
       return _itemCount;
     }
 
-    public int Add(LanvarioRTFLegendItem item)
-    {
-      _itemCount = this.AddRow(item, item.Caption.Text);
-      item.Caption.Text = item.Caption.Text;
-      Title = item.Caption.Text;
-      if (_itemCount == 0)
-      {
-        _height = item.ItemHeight;
-        _orgHeight = item.ItemHeight;
-      }
-      else
-        _height += item.ItemHeight;
-
-      this.RemoveClickEvent(item);
-
-      item.ItemDblClick += (sender, e) =>
-      {
-        if (ItemDblClick != null)
-        {
-          ItemDblClick(sender, e);
-        }
-      };
-
-      item.MousePressEvent += (sender, e) =>
-      {
-        if (MousePressEvent != null)
-        {
-          MousePressEvent(sender, e);
-        }
-      };
-
-      this.Height = _height + _heightPanel;
-      return _itemCount;
-    }
-
-    private void RemoveClickEvent(LanvarioLegendItem lanvarioLegendItem)
+    private void RemoveClickEvent(LanvarioSideLegendItem lanvarioLegendItem)
     {
       // Uses reflection to remove every Click handler stored on the item under Control's private
       // EventClick key. This depends on the Windows Forms private members EventClick and Events
@@ -153,28 +118,10 @@ namespace LANVARIO.Map.Controls
       eventHandlerList.RemoveHandler(eventClick, eventHandlerList[eventClick]);
     }
 
-    private void RemoveClickEvent(LanvarioRTFLegendItem lanvarioLegendItem)
-    {
-      object eventClick = typeof(Control).GetField("EventClick", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Static).GetValue(lanvarioLegendItem);
-      System.ComponentModel.EventHandlerList eventHandlerList = (EventHandlerList)lanvarioLegendItem.GetType().GetProperty("Events", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(lanvarioLegendItem, null);
-      eventHandlerList.RemoveHandler(eventClick, eventHandlerList[eventClick]);
-    }
-
-    private int AddRow(LanvarioLegendItem imageLegend, string text)
+    private int AddRow(LanvarioSideLegendItem imageLegend, string text)
     {
       var row = AddTableRow(imageLegend.ItemHeight, imageLegend.Width);
       imageLegend.Dock = DockStyle.Fill;
-
-      tableLayoutPanel1.Controls.Add(imageLegend, 0, row);
-
-      return row;
-    }
-
-    private int AddRow(LanvarioRTFLegendItem imageLegend, string text)
-    {
-      var row = AddTableRow(imageLegend.ItemHeight, imageLegend.Width);
-      imageLegend.Dock = DockStyle.Fill;
-
 
       tableLayoutPanel1.Controls.Add(imageLegend, 0, row);
 

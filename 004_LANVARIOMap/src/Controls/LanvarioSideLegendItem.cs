@@ -233,6 +233,23 @@ namespace LANVARIO.Map.Controls
         /// </summary>  
         public event OnDblClick ItemDblClick;
 
+        /// <summary>
+        /// Mouse press on the picture or the label; the sender is that picture box or label.
+        /// </summary>
+        public event MouseEventHandler MousePressEvent
+        {
+            add
+            {
+                pictureBoxSideLegend.MouseDown += value;
+                labelSideLegend.MouseDown += value;
+            }
+            remove
+            {
+                pictureBoxSideLegend.MouseDown -= value;
+                labelSideLegend.MouseDown -= value;
+            }
+        }
+
         protected override void Dispose(bool disposing)
         {
             if (disposing && (components != null))

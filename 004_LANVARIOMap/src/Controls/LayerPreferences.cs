@@ -876,7 +876,7 @@ namespace LANVARIO.Map.Controls
 					if (_defaultMap == null)
 					{
 						_defaultMap = Session.Current.MapFactory.CreateEmptyMap("DefaultMap", "DefaultMapAlias", new Size(400, 400));
-						WorkSpaceLoader workSpaceLoader = new WorkSpaceLoader(_mapControl.MapDataPath + "\\TALLENEX.mws");
+						WorkSpaceLoader workSpaceLoader = new WorkSpaceLoader(_mapControl.MapDataPath + "\\WKFS.mws");
 						workSpaceLoader.Load(_defaultMap);
 					}
 					FeatureLayer featureLayer = _defaultMap.Layers[selectedFeatureLayer.Alias] as FeatureLayer;

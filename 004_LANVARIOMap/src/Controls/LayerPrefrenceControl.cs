@@ -34,7 +34,7 @@ namespace LANVARIO.Map.Controls
         private const double _SymbolSizeLimit = 48d;
 
         private LabelPreferencesDialog labelPreferencesDlg;
-        private Map map;
+        private MapInfo.Mapping.Map map;
         private LabelSource labelSource;
         private LabelOption labelOption;
 
@@ -193,7 +193,7 @@ namespace LANVARIO.Map.Controls
         /// Get and set the current map
         /// </summary>
         [System.ComponentModel.Browsable(false)]
-        public Map Map
+        public MapInfo.Mapping.Map Map
         {
             get
             {

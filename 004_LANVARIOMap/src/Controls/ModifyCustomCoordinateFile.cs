@@ -85,13 +85,13 @@ namespace LANVARIO.Map.Controls
                 {
                     strFileName = txtFileName.Text;
                     // OptionMenu writes to the shared custom coordinate row keyed by _custCoordID.
-                    // RenderMenu saves to the current user's settings. Any other preference saves
+                    // LayerPrefrence saves to the current user's settings. Any other preference saves
                     // nothing but still fills the two result properties.
                     if (ThemeManager.Instance.custCoordApplyPrefrence == CustomCoordinateApplyPrefrence.OptionMenu)
                     {
                         SQLDBManager.Instance.UpdateCoustomCoordinateFileInDB(null, strFileName, StyleString, _custCoordID);
                     }
-                    else if (ThemeManager.Instance.custCoordApplyPrefrence == CustomCoordinateApplyPrefrence.RenderMenu)
+                    else if (ThemeManager.Instance.custCoordApplyPrefrence == CustomCoordinateApplyPrefrence.LayerPrefrence)
                     {
                         UpdateCoordinateSettingsInDB(strFileName, StyleString);
                     }
@@ -213,12 +213,12 @@ namespace LANVARIO.Map.Controls
             if (_symbolStyleDlg.ShowDialog() == DialogResult.OK)
             {
                 _currentSymbolStyle = _symbolStyleDlg.SymbolStyle;
-                // In RenderMenu mode the slider value goes into the per-user settings object,
+                // In LayerPrefrence mode the slider value goes into the per-user settings object,
                 // created on first use. Otherwise it goes onto the map control's default custom
                 // coordinate symbol style.
                 if (_trackBarTransparency != null)
                 {
-                    if (ThemeManager.Instance.custCoordApplyPrefrence == CustomCoordinateApplyPrefrence.RenderMenu)
+                    if (ThemeManager.Instance.custCoordApplyPrefrence == CustomCoordinateApplyPrefrence.LayerPrefrence)
                     {
                         if (ThemeManager.Instance.custcordSettings == null)
                         { 

@@ -210,7 +210,7 @@ namespace LANVARIO.Map.Controls
                                             }
                                     }
 
-                                    _customCoordinateBranch = new LANVARIO.Map.Views.Custom_coordinate_Branch();
+                                    _customCoordinateBranch = new LANVARIO.Map.Controls.Custom_coordinate_Branch();
 
                                     if (_customCoordinateBranch != null)
                                     {

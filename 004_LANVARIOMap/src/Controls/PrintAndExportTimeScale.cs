@@ -38,7 +38,7 @@ namespace LANVARIO.Map.Controls
 
             // _isSingleYear must be set before FillAvailableIntervals, because it decides whether
             // the tree is built as years with quarters or as a flat list of months.
-            if (LANVARIO.Map.Manager.ThemeManager.Instance.MapControl.SlidebarStyle == TimeScaleSlideBarType.SingleYear)
+            if (LANVARIO.Map.Manager.ThemeManager.Instance.MapControl.SlidebarStyle == LANVARIO.Windows.MACUI.SlidebarStyle.SingleYear)
                 _isSingleYear = true;
 
             FillAvailableIntervals();
@@ -399,7 +399,7 @@ namespace LANVARIO.Map.Controls
                           System.Reflection.MethodBase.GetCurrentMethod()));
 
                 bool isSingleYear = false;
-                if (LANVARIO.Map.Manager.ThemeManager.Instance.MapControl.SlidebarStyle == TimeScaleSlideBarType.SingleYear)
+                if (LANVARIO.Map.Manager.ThemeManager.Instance.MapControl.SlidebarStyle == LANVARIO.Windows.MACUI.SlidebarStyle.SingleYear)
                 {
                     isSingleYear = true;
                 }

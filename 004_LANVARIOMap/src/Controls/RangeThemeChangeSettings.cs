@@ -20,6 +20,12 @@ namespace LANVARIO.Map.Controls
         public Color OtherColor { get; set; }
 
         /// <summary>
+        /// False when the settings were restored without a saved range theme: no ranged theme is
+        /// to be created from them.
+        /// </summary>
+        public bool CreateRangedTheme { get; set; }
+
+        /// <summary>
         /// Shallow copy: the copy shares the same DefaultColor and DefaultGreenColor arrays, so
         /// changing an element through one instance shows in the other.
         /// </summary>

@@ -25,7 +25,7 @@ namespace LANVARIO.Map.Entities
         /// The result always has alpha 255, because a Win32 colour carries only red, green and
         /// blue.
         /// </summary>
-        public static Color ConvertWin32ToARGBOpaque(int win32Color)
+        public static Color ConvertWin32ToARGBOpaque(this int win32Color)
         {
             Color result = ColorTranslator.FromWin32(win32Color);
             return Color.FromArgb(255, result.R, result.G, result.B);
@@ -35,7 +35,7 @@ namespace LANVARIO.Map.Entities
         /// Alpha is dropped, so a translucent colour comes back opaque from
         /// ConvertWin32ToARGBOpaque.
         /// </summary>
-        public static int ConvertARGBToWin32(Color color)
+        public static int ConvertARGBToWin32(this Color color)
         {
             return ColorTranslator.ToWin32(color);
         }

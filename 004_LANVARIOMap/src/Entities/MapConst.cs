@@ -172,7 +172,11 @@ namespace LANVARIO.Map.Entities
         EqualCount = 1,
         EqualRangeSize = 2,
         NaturalBreak = 3,
-        StandardDeviation = 4
+        StandardDeviation = 4,
+        /// <summary>
+        /// A method this program cannot apply; the ranged settings are dropped.
+        /// </summary>
+        Unknown = -2
     }
 
     /// <summary>

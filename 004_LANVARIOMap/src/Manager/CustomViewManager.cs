@@ -132,7 +132,7 @@ namespace LANVARIO.Map.Manager
 
                 // Zoom mode needs the view-changed handler only. Coordinate mode needs the
                 // mouse-move handler only.
-                if (_statusDisplayType == StatusDisplayType.ZoomScale)
+                if (_statusDisplayType == StatusDisplayType.Zoom)
                 {
                     if (this._viewChangedCount == 0)
                     {

@@ -405,7 +405,7 @@ namespace LANVARIO.Map.Manager
                         {
 
                             _defaultMap = Session.Current.MapFactory.CreateEmptyMap("DefaultMapNameFromWorkspaceFile", "DefaultMapAliasFromWorkspaceFile", new Size(400, 400));
-                            WorkSpaceLoader loader = new WorkSpaceLoader(this.MapControl.MapDataPath + "\\TALLENEX.mws");
+                            WorkSpaceLoader loader = new WorkSpaceLoader(this.MapControl.MapDataPath + "\\WKFS.mws");
                             loader.Load(_defaultMap);
 
                         }

@@ -336,7 +336,7 @@ namespace LANVARIO.Map.Manager {
                                         legendfram.Draw(g, rect, pt);
                                         // The item key is the trimmed layer alias, and its label
                                         // is the title.
-                                        legendControl.Add(new LanvarioLegendItem(legendImage, flayer.Alias.Trim(),title,gType));
+                                        legendControl.Add(new LanvarioSideLegendItem(legendImage, flayer.Alias.Trim(),title,gType));
                                         NoOfLayers++;
                                     }
                                 }
@@ -773,7 +773,7 @@ namespace LANVARIO.Map.Manager {
                     rect.Width = templegengframe.Width;
                     rect.Height = templegengframe.Height;
                     templegengframe.Draw(g, rect, pt);
-                    lanvarioLegendTheme.Add(new LanvarioLegendItem(legendImage, string.Empty));
+                    lanvarioLegendTheme.Add(new LanvarioSideLegendItem(legendImage, string.Empty));
                     return true;
                 }
                 else {
@@ -1338,7 +1338,7 @@ namespace LANVARIO.Map.Manager {
                     rect.Width = templegengframe.Width;
                     rect.Height = templegengframe.Height;
                     templegengframe.Draw(g, rect, pt);
-                    lanvarioLegendTheme.Add(new LanvarioLegendItem(legendImage, string.Empty));
+                    lanvarioLegendTheme.Add(new LanvarioSideLegendItem(legendImage, string.Empty));
                     return true;
                 }
                 else {
@@ -1419,7 +1419,7 @@ namespace LANVARIO.Map.Manager {
                     rect.Width = templegengframe.Width;
                     rect.Height = templegengframe.Height;
                     templegengframe.Draw(g, rect, pt);
-                    lanvarioLegendTheme.Add(new LanvarioLegendItem(legendImage, string.Empty));
+                    lanvarioLegendTheme.Add(new LanvarioSideLegendItem(legendImage, string.Empty));
                     return true;
                 }
                 else {

@@ -389,7 +389,7 @@ namespace LANVARIO.Map.Manager
 
             DataSet tractInfoSet = new DataSet();
             string procName = string.Empty;
-            string filters = LARMapInfo.Filters;            
+            var filters = LARMapInfo.Filters;            
 
             try
             {
@@ -593,7 +593,7 @@ namespace LANVARIO.Map.Manager
                     censusYear = LARMapInfo.LARInfo.CensusYear;
                 }
                 string lmiIndic = string.Empty;
-                string filters = LARMapInfo.Filters;
+                var filters = LARMapInfo.Filters;
                 SqlDatabase sqlDatabase = new SqlDatabase(ConnectionString);
                 string procName = string.Empty;
 
@@ -1956,7 +1956,7 @@ namespace LANVARIO.Map.Manager
         /// <param name="Key"></param>
         /// <param name="Name"></param>
         /// <param name="IsDelete"></param>
-        public void SaveCurrentLARInfo(CurrentLARInfo currentLAR, int UserID, string Key, string Name, int IsDelete)
+        public void SaveCurrentLARInfo(DefaultLarInfo currentLAR, int UserID, string Key, string Name, int IsDelete)
         {
             // Stores the LAR information as XML text through the same procedure as
             // SaveUsersSettings. GetSavedCurrenLARFromDB reads it back by UserID and Key. A null
@@ -2002,12 +2002,12 @@ namespace LANVARIO.Map.Manager
             }
         }
 
-        public CurrentLARInfo GetSavedCurrenLARFromDB(int UserID, string Key)
+        public DefaultLarInfo GetSavedCurrenLARFromDB(int UserID, string Key)
         {
             // The caller gets this default instance when any later step throws, including a failed
             // parse. A missing or empty setting gives null instead. So there are three outcomes:
             // null, a default object, or the saved object.
-            CurrentLARInfo returnValue = new CurrentLARInfo();
+            DefaultLarInfo returnValue = new DefaultLarInfo();
             try
             {
                 SqlDatabase sqlDatabase = new SqlDatabase(ConnectionString);
@@ -2040,7 +2040,7 @@ namespace LANVARIO.Map.Manager
 
                     // A MemoryStream built from a byte array starts at position 0, so parsing
                     // reads from the first byte without a seek.
-                    returnValue = (CurrentLARInfo)serializer.Deserialize(xml_stream);
+                    returnValue = (DefaultLarInfo)serializer.Deserialize(xml_stream);
                     xml_stream.Flush();
                     xml_stream.Close();
                 }

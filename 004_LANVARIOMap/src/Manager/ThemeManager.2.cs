@@ -222,7 +222,7 @@ namespace LANVARIO.Map.Manager
                     // Each fill style is keyed by its position ("0", "1", ...), which keeps the
                     // order of the pie slices. The counter goes up once per interior written, so
                     // the keys stay contiguous.
-                    SQLDBManager.Instance.InsertMapsThemeSettingsIntoDB(serializedString, savedMapID, LANVARIO.Map.Entities.MapsThemeKeys.ThemePieFillStyles, (i++).ToString());
+                    SQLDBManager.Instance.InsertMapsThemeSettingsIntoDB(serializedString, savedMapID, LANVARIO.Map.Entities.MapsThemeKeys.ThemePieFillStyle, (i++).ToString());
                 }
             }
             if (ThemePieExpression != null && ThemePieExpression.Count > 0)
@@ -244,7 +244,7 @@ namespace LANVARIO.Map.Manager
           
             if (this.themeOverlayRange != null)
             {
-                RangeThemeSettings settings = new RangeThemeSettings();
+                RangeThemeChangeSettings settings = new RangeThemeChangeSettings();
                 settings.CreateRangedTheme = true;
                 settings.DistributionMethod = themeOverlayRange.Distribution.ToString();
                 // The saved range count is the number of bins that exist now, not a separately
@@ -266,7 +266,7 @@ namespace LANVARIO.Map.Manager
                 string serializedString = string.Empty;
                 using (MemoryStream stream = new MemoryStream())
                 {
-                    XmlSerializer xmlSerializer = new XmlSerializer(typeof(RangeThemeSettings));
+                    XmlSerializer xmlSerializer = new XmlSerializer(typeof(RangeThemeChangeSettings));
                     xmlSerializer.Serialize(stream, settings);
                     serializedString = MapState.UTF8ByteArrayToString(stream.ToArray());
                     stream.Flush();

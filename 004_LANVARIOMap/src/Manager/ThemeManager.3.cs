@@ -604,7 +604,7 @@ namespace LANVARIO.Map.Manager
         /// </summary>
         public void BlockRangeThemeCreation()
         {
-            _RangeThemeSettings = new RangeThemeSettings();
+            _RangeThemeSettings = new RangeThemeChangeSettings();
             _RangeThemeSettings.CreateRangedTheme = false;
         }
 
@@ -632,8 +632,8 @@ namespace LANVARIO.Map.Manager
                 mapState = mapState.Replace("&#x1", "");
                 using (MemoryStream mapStateStream = new MemoryStream(MapState.StringToUTF8ByteArray(mapState)))
                 {
-                    XmlSerializer deserializer = new XmlSerializer(typeof(RangeThemeSettings));
-                    _RangeThemeSettings = (RangeThemeSettings)deserializer.Deserialize(mapStateStream);
+                    XmlSerializer deserializer = new XmlSerializer(typeof(RangeThemeChangeSettings));
+                    _RangeThemeSettings = (RangeThemeChangeSettings)deserializer.Deserialize(mapStateStream);
                     mapStateStream.Flush();
                     mapStateStream.Close();
                 }
@@ -650,7 +650,7 @@ namespace LANVARIO.Map.Manager
             }
             else
             {
-                _RangeThemeSettings = new RangeThemeSettings();
+                _RangeThemeSettings = new RangeThemeChangeSettings();
                 _RangeThemeSettings.CreateRangedTheme = false;
 
                 retVal = false;
@@ -681,7 +681,7 @@ namespace LANVARIO.Map.Manager
                     }
                     else
                     {
-                        _RangeThemeSettings = new RangeThemeSettings();
+                        _RangeThemeSettings = new RangeThemeChangeSettings();
                         _RangeThemeSettings.DistributionMethod = rangeTheme.GetDistributionMethod().ToString();
                         _RangeThemeSettings.CustomMinValue = "";
                         _RangeThemeSettings.CustomMaxValue = "";

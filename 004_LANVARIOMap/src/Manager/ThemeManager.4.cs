@@ -385,7 +385,7 @@ namespace LANVARIO.Map.Manager
 
             if (theme != null && theme.ThemeSettings != null)
             {
-                if (theme.ThemeType == LegacyThemeType.Range)
+                if (theme.ThemeType == LegacyThemeType.RangeSolid)
                 {
                     if (theme.ThemeSettings.RangedSettings != null)
                     {

@@ -55,7 +55,7 @@ namespace LANVARIO.Map.Manager {
         private LegendsFrameThemeSettings _RangeFrameThemeSettings;
 
         //Range Theme Settings Class
-        private RangeThemeSettings _RangeThemeSettings;
+        private RangeThemeChangeSettings _RangeThemeSettings;
 
         //Range Theme Lower Settings For Legend rows
         private List<LegacyThemeLegendItem> _RangeThemeLegendItems;
@@ -245,7 +245,7 @@ namespace LANVARIO.Map.Manager {
         private LegendsFrameThemeSettings _OverlayFrameThemeSettings;
 
         //Range Theme Settings Class
-        private RangeThemeSettings _ThematicOverlaySettings;
+        private RangeThemeChangeSettings _ThematicOverlaySettings;
 
         //Range Theme Lower Settings For Legend rows
         private List<LegacyThemeLegendItem> _ThematicOverlayLegendItems;

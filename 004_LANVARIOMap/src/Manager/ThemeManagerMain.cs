@@ -54,14 +54,14 @@ namespace LANVARIO.Map.Manager
             Logger.Write(this.GetType() + "." + System.Reflection.MethodBase.GetCurrentMethod());
             bool result = false;
             _ThematicOverlaySettings = null;
-            string savedData = SQLDBManager.Instance.GetMapsThemeSettingsFromDB(savedMapID, MapsThemeKeys.ThematicOverlaySettings);
+            string savedData = SQLDBManager.Instance.GetMapsThemeSettingsFromDB(savedMapID, MapsThemeKeys.ThematicOverlaySettings, "");
             if (!string.IsNullOrEmpty(savedData))
             {
                 savedData = savedData.Replace("&#x1", "");
                 using (MemoryStream ms = new MemoryStream(MapState.StringToUTF8ByteArray(savedData)))
                 {
-                    XmlSerializer mySerializer = new XmlSerializer(typeof(RangeThemeSettings));
-                    _ThematicOverlaySettings = (RangeThemeSettings)mySerializer.Deserialize(ms);
+                    XmlSerializer mySerializer = new XmlSerializer(typeof(RangeThemeChangeSettings));
+                    _ThematicOverlaySettings = (RangeThemeChangeSettings)mySerializer.Deserialize(ms);
                     ms.Flush();
                     ms.Close();
                 }
@@ -93,7 +93,7 @@ namespace LANVARIO.Map.Manager
                 if (theme.ThemeSettings != null && theme.ThemeSettings.RangedSettings != null)
                 {
                     LegacyThemeSettingRanged rangedSettings = theme.ThemeSettings.RangedSettings;
-                    _ThematicOverlaySettings = new RangeThemeSettings();
+                    _ThematicOverlaySettings = new RangeThemeChangeSettings();
                     _ThematicOverlaySettings.DistributionMethod = rangedSettings.GetDistributionMethod().ToString();
                     // Older themes carry no custom bounds, so empty strings are stored.
                     _ThematicOverlaySettings.CustomMinValue = "";
@@ -146,7 +146,7 @@ namespace LANVARIO.Map.Manager
         public bool IsRestoredThematicOverlayCustomDisplay(int savedMapID)
         {
             Logger.Write(this.GetType() + "." + System.Reflection.MethodBase.GetCurrentMethod());
-            string savedData = SQLDBManager.Instance.GetMapsThemeSettingsFromDB(savedMapID, MapsThemeKeys.ThematicOverlayIsCustomDisplay);
+            string savedData = SQLDBManager.Instance.GetMapsThemeSettingsFromDB(savedMapID, MapsThemeKeys.ThematicOverlayIsCustomDisplay, "");
             // A missing value means not custom. Any other text must be "true" or "false", or
             // Boolean.Parse throws.
             return string.IsNullOrEmpty(savedData) ? false : Boolean.Parse(savedData);
@@ -164,7 +164,7 @@ namespace LANVARIO.Map.Manager
 
             DemogVars result = null;
 
-            string savedData = SQLDBManager.Instance.GetMapsThemeSettingsFromDB(savedMapID, MapsThemeKeys.ThematicOverlaySelectedLayer);
+            string savedData = SQLDBManager.Instance.GetMapsThemeSettingsFromDB(savedMapID, MapsThemeKeys.ThematicOverlaySelectedLayer, "");
 
             if (!string.IsNullOrEmpty(savedData))
             {
@@ -390,7 +390,7 @@ namespace LANVARIO.Map.Manager
             Logger.Write(this.GetType() + "." + System.Reflection.MethodBase.GetCurrentMethod());
             bool result = false;
             _DotDensitySettings = null;
-            string savedData = SQLDBManager.Instance.GetMapsThemeSettingsFromDB(savedMapID, MapsThemeKeys.DotDensitySettings);
+            string savedData = SQLDBManager.Instance.GetMapsThemeSettingsFromDB(savedMapID, MapsThemeKeys.DotDensitySettings, "");
             if (!string.IsNullOrEmpty(savedData))
             {
                 savedData = savedData.Replace("&#x1", "");
@@ -471,7 +471,7 @@ namespace LANVARIO.Map.Manager
         public bool IsRestoredDotDensityCustomDisplay(int savedMapID)
         {
             Logger.Write(this.GetType() + "." + System.Reflection.MethodBase.GetCurrentMethod());
-            string savedData = SQLDBManager.Instance.GetMapsThemeSettingsFromDB(savedMapID, MapsThemeKeys.DotDensityIsCustomDisplay);
+            string savedData = SQLDBManager.Instance.GetMapsThemeSettingsFromDB(savedMapID, MapsThemeKeys.DotDensityIsCustomDisplay, "");
             // Same rule as the thematic overlay flag. Missing is false, and other text must parse
             // as a boolean.
             return string.IsNullOrEmpty(savedData) ? false : Boolean.Parse(savedData);
@@ -486,7 +486,7 @@ namespace LANVARIO.Map.Manager
 
             DemogVars result = null;
 
-            string savedData = SQLDBManager.Instance.GetMapsThemeSettingsFromDB(savedMapID, MapsThemeKeys.DotDensitySelectedLayer);
+            string savedData = SQLDBManager.Instance.GetMapsThemeSettingsFromDB(savedMapID, MapsThemeKeys.DotDensitySelectedLayer, "");
 
             if (!string.IsNullOrEmpty(savedData))
             {
@@ -548,7 +548,7 @@ namespace LANVARIO.Map.Manager
 
             MapInfo.Styles.Font result = null;
             FontSerializable fontStyle = null;
-            string savedData = SQLDBManager.Instance.GetMapsThemeSettingsFromDB(savedMapID, themeKey);
+            string savedData = SQLDBManager.Instance.GetMapsThemeSettingsFromDB(savedMapID, themeKey, "");
             if (!string.IsNullOrEmpty(savedData))
             {
                 savedData = savedData.Replace("&#x1", "");
@@ -581,7 +581,7 @@ namespace LANVARIO.Map.Manager
             // text leaves the dialog's value unchanged.
             if (modifyDotDensityThemeDlg != null)
             {
-                string savedData = SQLDBManager.Instance.GetMapsThemeSettingsFromDB(savedMapID, MapsThemeKeys.DotDensityBaseDotValue);
+                string savedData = SQLDBManager.Instance.GetMapsThemeSettingsFromDB(savedMapID, MapsThemeKeys.DotDensityBaseDotValue, "");
                 if (!string.IsNullOrEmpty(savedData))
                 {
                     // decimal.Parse uses the current culture and throws on text that is not
@@ -598,7 +598,7 @@ namespace LANVARIO.Map.Manager
             Logger.Write(this.GetType() + "." + System.Reflection.MethodBase.GetCurrentMethod());
             InflectionSerializable result = null;
 
-            string savedData = SQLDBManager.Instance.GetMapsThemeSettingsFromDB(savedMapID, themeKey);
+            string savedData = SQLDBManager.Instance.GetMapsThemeSettingsFromDB(savedMapID, themeKey, "");
             if (!string.IsNullOrEmpty(savedData))
             {
                 savedData = savedData.Replace("&#x1", "");

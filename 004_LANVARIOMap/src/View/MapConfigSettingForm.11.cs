@@ -15,7 +15,7 @@ using System.Xml.Serialization;
 using System.IO;
 using MapInfo.Data;
 using Microsoft.Practices.EnterpriseLibrary.ExceptionHandling;
-using TALLENEX.Wiz.Context;
+using WKFS.Wiz.Context;
 using System.Collections.ObjectModel;
 using LANVARIO.Map.View;
 

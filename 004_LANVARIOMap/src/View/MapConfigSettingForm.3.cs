@@ -24,7 +24,7 @@ namespace LANVARIO.Map.View
         /// </summary>
         /// <param name="sender"></param>
         /// <param name="e"></param>
-        private void TreeControl_ClearButtonClicked(object sender, LANVARIO.TALLENEX.Clear.ClearEventArgs e)
+        private void TreeControl_ClearButtonClicked(object sender, ClearEventArgs e)
         {
             // _currentOpenMapDataWindow holds the name of the link label whose layer picker is
             // open, so each case clears only the slot tied to that label.

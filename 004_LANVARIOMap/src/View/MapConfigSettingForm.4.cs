@@ -106,12 +106,12 @@ namespace LANVARIO.Map.View
                     }
 
                     ShowCurrentFileFilterDialogEventArgs dta = new ShowCurrentFileFilterDialogEventArgs();
-                    TALLENEX.Wiz.Context.Filter filter = new TALLENEX.Wiz.Context.Filter();
+                    WKFS.Wiz.Context.Filter filter = new WKFS.Wiz.Context.Filter();
                     filter.WHEREClause = loanVars;
                     // The loan-variable clause is tagged with the "lar" alias, so the filter
                     // dialog can place the clause against that table alias.
                     filter.TableAlias = "lar";
-                    dta.Filters = new System.Collections.ObjectModel.Collection<TALLENEX.Wiz.Context.Filter>();
+                    dta.Filters = new System.Collections.ObjectModel.Collection<WKFS.Wiz.Context.Filter>();
                     dta.Filters.Add(filter);
 
                     // The filter dialog is raised through this form's handler. Nothing else in
@@ -255,10 +255,10 @@ namespace LANVARIO.Map.View
                     }
 
                     ShowCurrentFileFilterDialogEventArgs dta = new ShowCurrentFileFilterDialogEventArgs();
-                    TALLENEX.Wiz.Context.Filter filter = new TALLENEX.Wiz.Context.Filter();
+                    WKFS.Wiz.Context.Filter filter = new WKFS.Wiz.Context.Filter();
                     filter.WHEREClause = loanVars;
                     filter.TableAlias = "lar";
-                    dta.Filters = new System.Collections.ObjectModel.Collection<TALLENEX.Wiz.Context.Filter>();
+                    dta.Filters = new System.Collections.ObjectModel.Collection<WKFS.Wiz.Context.Filter>();
                     dta.Filters.Add(filter);
 
                     this.OnShowCurrentFileMapData(sender, dta);
@@ -361,10 +361,10 @@ namespace LANVARIO.Map.View
                     }
 
                     ShowCurrentFileFilterDialogEventArgs dta = new ShowCurrentFileFilterDialogEventArgs();
-                    TALLENEX.Wiz.Context.Filter filter = new TALLENEX.Wiz.Context.Filter();
+                    WKFS.Wiz.Context.Filter filter = new WKFS.Wiz.Context.Filter();
                     filter.WHEREClause = loanVars;
                     filter.TableAlias = "lar";
-                    dta.Filters = new System.Collections.ObjectModel.Collection<TALLENEX.Wiz.Context.Filter>();
+                    dta.Filters = new System.Collections.ObjectModel.Collection<WKFS.Wiz.Context.Filter>();
                     dta.Filters.Add(filter);
 
                     this.OnShowCurrentFileMapData(sender, dta);
@@ -475,10 +475,10 @@ namespace LANVARIO.Map.View
                     }
 
                     ShowCurrentFileFilterDialogEventArgs dta = new ShowCurrentFileFilterDialogEventArgs();
-                    TALLENEX.Wiz.Context.Filter filter = new TALLENEX.Wiz.Context.Filter();
+                    WKFS.Wiz.Context.Filter filter = new WKFS.Wiz.Context.Filter();
                     filter.WHEREClause = loanVars;
                     filter.TableAlias = "lar";
-                    dta.Filters = new System.Collections.ObjectModel.Collection<TALLENEX.Wiz.Context.Filter>();
+                    dta.Filters = new System.Collections.ObjectModel.Collection<WKFS.Wiz.Context.Filter>();
                     dta.Filters.Add(filter);
 
                     this.OnShowCurrentFileMapData(sender, dta);
@@ -509,10 +509,10 @@ namespace LANVARIO.Map.View
                     }
 
                     ShowCurrentFileFilterDialogEventArgs dta = new ShowCurrentFileFilterDialogEventArgs();
-                    TALLENEX.Wiz.Context.Filter filter = new TALLENEX.Wiz.Context.Filter();
+                    WKFS.Wiz.Context.Filter filter = new WKFS.Wiz.Context.Filter();
                     filter.WHEREClause = loanVars;
                     filter.TableAlias = "lar";
-                    dta.Filters = new System.Collections.ObjectModel.Collection<TALLENEX.Wiz.Context.Filter>();
+                    dta.Filters = new System.Collections.ObjectModel.Collection<WKFS.Wiz.Context.Filter>();
                     dta.Filters.Add(filter);
 
                     this.OnShowCurrentFileMapData(sender, dta);
@@ -627,10 +627,10 @@ namespace LANVARIO.Map.View
                     }
 
                     ShowCurrentFileFilterDialogEventArgs dta = new ShowCurrentFileFilterDialogEventArgs();
-                    TALLENEX.Wiz.Context.Filter filter = new TALLENEX.Wiz.Context.Filter();
+                    WKFS.Wiz.Context.Filter filter = new WKFS.Wiz.Context.Filter();
                     filter.WHEREClause = loanVars;
                     filter.TableAlias = "lar";
-                    dta.Filters = new System.Collections.ObjectModel.Collection<TALLENEX.Wiz.Context.Filter>();
+                    dta.Filters = new System.Collections.ObjectModel.Collection<WKFS.Wiz.Context.Filter>();
                     dta.Filters.Add(filter);
 
                     this.OnShowCurrentFileMapData(sender, dta);
@@ -735,10 +735,10 @@ namespace LANVARIO.Map.View
                     }
 
                     ShowCurrentFileFilterDialogEventArgs dta = new ShowCurrentFileFilterDialogEventArgs();
-                    TALLENEX.Wiz.Context.Filter filter = new TALLENEX.Wiz.Context.Filter();
+                    WKFS.Wiz.Context.Filter filter = new WKFS.Wiz.Context.Filter();
                     filter.WHEREClause = loanVars;
                     filter.TableAlias = "lar";
-                    dta.Filters = new System.Collections.ObjectModel.Collection<TALLENEX.Wiz.Context.Filter>();
+                    dta.Filters = new System.Collections.ObjectModel.Collection<WKFS.Wiz.Context.Filter>();
                     dta.Filters.Add(filter);
 
                     this.OnShowCurrentFileMapData(sender, dta);

@@ -418,16 +418,16 @@ namespace LANVARIO.Map.View
                 Logger.Write(String.Format("{0}.{1}",
                                            MethodBase.GetCurrentMethod().ReflectedType, MethodBase.GetCurrentMethod()));
                 // Derives the area type from whichever area radio button is checked. If none of
-                // them is checked, it falls back to CensusTract.
+                // them is checked, it falls back to Tract.
                 AreaType areaType = (AreaType)(radioBtnCensusTract.Checked
-                              ? AreaType.CensusTract
+                              ? AreaType.Tract
                               : (radioBtnCountry.Checked
-                                     ? AreaType.Country
+                                     ? AreaType.County
                                      : (radioBtnMSA.Checked
                                             ? AreaType.MSA
                                             : (radioBtnState.Checked
                                                    ? AreaType.State
-                                                   : AreaType.CensusTract))));
+                                                   : AreaType.Tract))));
 
                 // Dispatches on the designer name of the sender, so renaming a radio button
                 // silently drops its case. The current file, user-defined assessment and custom

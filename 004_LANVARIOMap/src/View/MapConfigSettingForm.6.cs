@@ -646,8 +646,8 @@ namespace LANVARIO.Map.View
                 ShowCurrentFileFilterDialogEventArgs e = new ShowCurrentFileFilterDialogEventArgs();
                 e.IsOK = true;
                 // A field name of "count", in any case, maps to Count; every other field name maps
-                // to Average.
-                e.ColumnVlaue = (String.Compare(demogVars.FieldName, "count", true) == 0) ? ColumnValueType.Count : ColumnValueType.Average;
+                // to Amount.
+                e.ColumnVlaue = (String.Compare(demogVars.FieldName, "count", true) == 0) ? ColumnValueType.Count : ColumnValueType.Amount;
                 e.CurrentFileName = demogVars.VarName;
                 e.FilterState = demogVars.FilterState;
                 Filter filter = new Filter();

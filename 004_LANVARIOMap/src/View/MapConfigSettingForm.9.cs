@@ -393,7 +393,7 @@ namespace LANVARIO.Map.View
                 {
                     // With ranged settings present, manual-break distribution never shows
                     // "Custom", even when the theme is flagged custom.
-                    if (theme.ThemeSettings.RangedSettings.RangeDistMethod != LegacyMIMapRangeDistMethod.mapDistManualBreaks &&
+                    if (theme.ThemeSettings.RangedSettings.RangeDistMethod != LegacyRangeDistMethod.Custom &&
                           theme.CustomThemeSetting)
                         {
                              lblChangeDispSettingThematicShading.Text = "Current: Custom";

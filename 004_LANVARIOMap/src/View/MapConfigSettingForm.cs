@@ -160,7 +160,7 @@ namespace LANVARIO.Map.View
         private GroupBox grpBoxDotDensity;
         private GroupBox grpBoxAddDataLabels;
         private GroupBox grpBoxPieChart;
-        private ToolTip toolTipMapConfigSetting;
+        private System.Windows.Forms.ToolTip toolTipMapConfigSetting;
         private TreeViewPopup assessmentAreaTreeControl;
         private TreeViewPopup customAreaTreeControl;
         private TreeViewPopup selectDataLayerRangeThemeTreeControl;
