@@ -11,7 +11,7 @@ using MapInfo.Geometry;
 using LANVARIO.Map.View;
 using LANVARIO.Map.Controls;
 using LANVARIO.Map.Entities;
-using TALLENEX.Wiz.Context;
+using WKFS.Wiz.Context;
 using MapInfo.Mapping;
 using MapInfo.Tools;
 using ListViewItem = System.Windows.Forms.ListViewItem;
@@ -842,7 +842,7 @@ namespace LANVARIO.Map
         /// </summary>
         public UdfDefinition UdfDef { get; set; }
 
-        public System.Collections.ObjectModel.Collection<TALLENEX.Wiz.Context.Filter> DefaultFilterCollection { get; set; }
+        public System.Collections.ObjectModel.Collection<WKFS.Wiz.Context.Filter> DefaultFilterCollection { get; set; }
 
         /// <summary>
         /// Gets or sets the branch locations.
@@ -867,7 +867,7 @@ namespace LANVARIO.Map
         /// <summary>
         /// Gets or sets the last LAR Info.
         /// </summary>
-        internal System.Collections.ObjectModel.Collection<TALLENEX.Wiz.Context.Filter> LastFilterCollection { get; set; }
+        internal System.Collections.ObjectModel.Collection<WKFS.Wiz.Context.Filter> LastFilterCollection { get; set; }
 
         /// <summary>
         /// Gets or sets the last LAR Info.

@@ -60,7 +60,7 @@ namespace LANVARIO.Map
                     AssessmentFileName += node.Name;
                 });
 
-                if (Dialog.DialogType == DialogType.Print)
+                if (Dialog.DialogType == PrintExportType.Print)
                 {
                     bool isFirstPrint = false;
                     ThemeManager.Instance.SendToBackCTL.Clear();
@@ -302,7 +302,7 @@ namespace LANVARIO.Map
             if (Dialog.ShowDialog() == DialogResult.OK)
             {
                 EnableDisableControls(false);
-                if (Dialog.DialogType == DialogType.Print)
+                if (Dialog.DialogType == PrintExportGridAtlasType.Print)
                 {
                     bool isFirstPrint = false;
 
@@ -543,7 +543,7 @@ namespace LANVARIO.Map
                             ThemeManager.Instance.isMultiplePrint = false;
                         }
 
-                        if (ThemeManager.Instance.MapControl.SlidebarStyle == SlidebarStyle.MonthStyle)
+                        if (ThemeManager.Instance.MapControl.SlidebarStyle == SlidebarStyle.SingleYear)
                         {
                             // Month maps are printed in month order, and quarter maps by year and
                             // then quarter. This way the batch output follows the calendar
@@ -574,7 +574,7 @@ namespace LANVARIO.Map
                     }
                 }
 
-                if (Dialog.DialogType == DialogType.Print)
+                if (Dialog.DialogType == PrintExportTimeScaleType.Print)
                 {
                     bool isFirstPrint = false;
                     pmmTimeScaleMaps.DisableEnableControls(false);
@@ -587,7 +587,7 @@ namespace LANVARIO.Map
                             WaitForResponse();
                             ThemeManager.Instance.LANVARIOLegendPieThemeImage = null;
 
-                            if (ThemeManager.Instance.MapControl.SlidebarStyle == SlidebarStyle.MonthStyle)
+                            if (ThemeManager.Instance.MapControl.SlidebarStyle == SlidebarStyle.SingleYear)
                             {
                                 pmmTimeScaleMaps.TimeScaleLARDataByMonth(node.Month, true);
                                 CurrentAssessmentFileName = node.MonthName;
@@ -687,7 +687,7 @@ namespace LANVARIO.Map
                         // the batch. Nothing is restored if none was recorded.
                         if (Dialog.LastSelectedTimeScaleOnMap != null)
                         {
-                            if (ThemeManager.Instance.MapControl.SlidebarStyle == SlidebarStyle.MonthStyle)
+                            if (ThemeManager.Instance.MapControl.SlidebarStyle == SlidebarStyle.SingleYear)
                                 pmmTimeScaleMaps.TimeScaleLARDataByMonth(Dialog.LastSelectedTimeScaleOnMap.Month, true);
                             else
                                 pmmTimeScaleMaps.TimeScaleLARDataByQuater(Dialog.LastSelectedTimeScaleOnMap.Quarter, Dialog.LastSelectedTimeScaleOnMap.Year, true);
@@ -705,7 +705,7 @@ namespace LANVARIO.Map
                         foreach (TimeScaleSelectedMaps node in Dialog.SelectedTimeScaleForPrintOrExport)
                         {
                             WaitForResponse();
-                            if (ThemeManager.Instance.MapControl.SlidebarStyle == SlidebarStyle.MonthStyle)
+                            if (ThemeManager.Instance.MapControl.SlidebarStyle == SlidebarStyle.SingleYear)
                             {
                                 pmmTimeScaleMaps.TimeScaleLARDataByMonth(node.Month, true);
                                 CurrentAssessmentFileName = node.MonthName;
@@ -736,7 +736,7 @@ namespace LANVARIO.Map
                         pmmTimeScaleMaps.DisableEnableControls(true);
                         if (Dialog.LastSelectedTimeScaleOnMap != null)
                         {
-                            if (ThemeManager.Instance.MapControl.SlidebarStyle == SlidebarStyle.MonthStyle)
+                            if (ThemeManager.Instance.MapControl.SlidebarStyle == SlidebarStyle.SingleYear)
                                 pmmTimeScaleMaps.TimeScaleLARDataByMonth(Dialog.LastSelectedTimeScaleOnMap.Month, true);
                             else
                                 pmmTimeScaleMaps.TimeScaleLARDataByQuater(Dialog.LastSelectedTimeScaleOnMap.Quarter, Dialog.LastSelectedTimeScaleOnMap.Year, true);
