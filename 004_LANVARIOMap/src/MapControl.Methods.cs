@@ -13,6 +13,7 @@ using LANVARIO.Map.Controls;
 using LANVARIO.Map.Entities;
 using LANVARIO.Map.Events;
 using LANVARIO.Map.Manager;
+using LANVARIO.Windows.MACUI;
 using System.ComponentModel;
 using MapInfo.Tools;
 using WKFS.Wiz.Context;
