@@ -3,6 +3,7 @@ namespace LANVARIO.Map
     partial class MapToolbarControl
     {
         private System.ComponentModel.IContainer components = null;
+
         protected override void Dispose(bool disposing)
         {
             if (disposing && (components != null))
@@ -307,6 +308,7 @@ namespace LANVARIO.Map
             // 
             // mapToolStrip
             // 
+            this.mapToolStrip.AutoSize = false;
             this.mapToolStrip.Dock = System.Windows.Forms.DockStyle.None;
             this.mapToolStrip.GripStyle = System.Windows.Forms.ToolStripGripStyle.Hidden;
             this.mapToolStrip.Items.AddRange(new System.Windows.Forms.ToolStripItem[] {
@@ -350,6 +352,7 @@ namespace LANVARIO.Map
             // PMMmapToolStrip
             // 
             this.PMMmapToolStrip.Anchor = ((System.Windows.Forms.AnchorStyles)((System.Windows.Forms.AnchorStyles.Top | System.Windows.Forms.AnchorStyles.Right)));
+            this.PMMmapToolStrip.AutoSize = false;
             this.PMMmapToolStrip.Dock = System.Windows.Forms.DockStyle.None;
             this.PMMmapToolStrip.GripStyle = System.Windows.Forms.ToolStripGripStyle.Hidden;
             this.PMMmapToolStrip.Items.AddRange(new System.Windows.Forms.ToolStripItem[] {
