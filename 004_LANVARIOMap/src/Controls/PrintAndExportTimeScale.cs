@@ -34,7 +34,7 @@ namespace LANVARIO.Map.Controls
 
             // _isSingleYear must be set before FillAvailableIntervals, because it decides whether
             // the tree is built as years with quarters or as a flat list of months.
-            if (LANVARIO.Map.Manager.ThemeManager.Instance.MapControl.SlidebarStyle == TimeScaleSlideBarType.SingleYear)
+            if (LANVARIO.Map.Manager.ThemeManager.Instance.MapControl.SlidebarStyle == LANVARIO.Windows.MACUI.SlidebarStyle.SingleYear)
                 _isSingleYear = true;
 
             FillAvailableIntervals();
@@ -395,7 +395,7 @@ namespace LANVARIO.Map.Controls
                           System.Reflection.MethodBase.GetCurrentMethod()));
 
                 bool isSingleYear = false;
-                if (LANVARIO.Map.Manager.ThemeManager.Instance.MapControl.SlidebarStyle == TimeScaleSlideBarType.SingleYear)
+                if (LANVARIO.Map.Manager.ThemeManager.Instance.MapControl.SlidebarStyle == LANVARIO.Windows.MACUI.SlidebarStyle.SingleYear)
                 {
                     isSingleYear = true;
                 }
