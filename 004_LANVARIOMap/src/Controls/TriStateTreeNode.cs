@@ -26,7 +26,7 @@ namespace LANVARIO.Map.Controls
             CheckboxVisible = true;
         }
 
-        public TriStateTreeNode(string text, int imageIndex, int selectedImageIndex, TriStateTreeNode[] children)
+        public TriStateTreeNode(string text, int imageIndex, int selectedImageIndex, params TriStateTreeNode[] children)
             : base(text, imageIndex, selectedImageIndex, children)
         {
             CheckboxVisible = true;

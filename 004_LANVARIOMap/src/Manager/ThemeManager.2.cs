@@ -253,7 +253,7 @@ namespace LANVARIO.Map.Manager
                 settings.NumRanges = themeOverlayRange.Bins.Count;
                 settings.AllowEmptyRanges = themeOverlayRange.AllowEmptyRanges;
                 settings.Rounding = themeOverlayRange.Rounding;
-                settings.RoundBy = themeOverlayRange.RoundBy;
+                settings.RoundBy = (decimal)themeOverlayRange.RoundBy;
                 // When rounding is off, a nonzero RoundBy from the open overlay dialog replaces
                 // the theme's own value. A zero from the dialog is read as "not set" and leaves
                 // the theme's RoundBy in place.

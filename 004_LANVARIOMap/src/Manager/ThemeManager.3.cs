@@ -690,7 +690,7 @@ namespace LANVARIO.Map.Manager
                         // Rounding is on exactly when RoundBy is non-zero. Example: RoundBy 0.0
                         // gives Rounding false, and RoundBy 10 gives true.
                         _RangeThemeSettings.Rounding = (rangeTheme.RoundBy != 0.0);
-                        _RangeThemeSettings.RoundBy = rangeTheme.RoundBy;
+                        _RangeThemeSettings.RoundBy = (decimal)rangeTheme.RoundBy;
                         _RangeThemeSettings.SpreadBy = rangeTheme.GetSpreadByPart().ToString();
                         _RangeThemeSettings.CreateRangedTheme = true;
                     }

@@ -945,7 +945,7 @@ namespace LANVARIO.Map.Manager {
                 DefaultRangeManager.SetDefaultRange(false, ref numberOfRanges, ref distributeRange); // This method is being called here because whenever a new layer of Band is being opened and is tried chances are for Layer Control Prefrences to be used there. If its used then Default Range selection would be inturrupted badly.
                 if (_RangeThemeSettings != null) {
                     allowEmptyRanges = _RangeThemeSettings.AllowEmptyRanges;
-                    numberOfRanges = _RangeThemeSettings.NumRanges;
+                    numberOfRanges = (int)_RangeThemeSettings.NumRanges;
                     // Enum.Parse throws if the saved string is not a member name of the enum.
                     // Saved settings must therefore hold exact names.
                     distributeRange = (DistributionMethod)Enum.Parse(typeof(DistributionMethod), _RangeThemeSettings.DistributionMethod);
@@ -960,7 +960,7 @@ namespace LANVARIO.Map.Manager {
                     themaeRange.RoundBy = Convert.ToDouble(Instance.DefaultRangeThemeChangeSettings.RoundBy);
                 if (_RangeThemeSettings != null) {
                     if (_RangeThemeSettings.Rounding) {
-                        themaeRange.RoundBy = _RangeThemeSettings.RoundBy;
+                        themaeRange.RoundBy = (double)_RangeThemeSettings.RoundBy;
                     }
                     else
                         themaeRange.RoundBy = 0;

@@ -102,7 +102,7 @@ namespace LANVARIO.Map.Manager
                     _ThematicOverlaySettings.AllowEmptyRanges = rangedSettings.AllowEmptyRange;
                     // Rounding counts as on exactly when RoundBy is non-zero.
                     _ThematicOverlaySettings.Rounding = (rangedSettings.RoundBy == 0d) ? false : true;
-                    _ThematicOverlaySettings.RoundBy = rangedSettings.RoundBy;
+                    _ThematicOverlaySettings.RoundBy = (decimal)rangedSettings.RoundBy;
                     _ThematicOverlaySettings.SpreadBy = rangedSettings.GetSpreadByPart().ToString();
                     _ThematicOverlaySettings.CreateRangedTheme = true;
                 }
@@ -133,7 +133,7 @@ namespace LANVARIO.Map.Manager
                 DefaultOverlayThemeChangeSettings.DistributionMethod = DistributionMethodSelection(ParseDistributionMethod(this._ThematicOverlaySettings.DistributionMethod));
                 DefaultOverlayThemeChangeSettings.CustomMinValue = _ThematicOverlaySettings.CustomMinValue;
                 DefaultOverlayThemeChangeSettings.CustomMaxValue = _ThematicOverlaySettings.CustomMaxValue;
-                DefaultOverlayThemeChangeSettings.NumRanges = _ThematicOverlaySettings.NumRanges;
+                DefaultOverlayThemeChangeSettings.NumRanges = (int)_ThematicOverlaySettings.NumRanges;
                 DefaultOverlayThemeChangeSettings.AllowEmptyRanges = _ThematicOverlaySettings.AllowEmptyRanges;
                 DefaultOverlayThemeChangeSettings.Rounding = _ThematicOverlaySettings.Rounding;
                 // RoundBy is turned into a string and parsed back to reach a decimal. Both steps
