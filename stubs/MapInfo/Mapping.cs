@@ -103,7 +103,7 @@ namespace MapInfo.Mapping
 
     public class ObjectThemeLayer : MapLayer
     {
-        internal ObjectThemeLayer(string name, string alias, ITheme theme) : base(name, alias, LayerType.Normal) { Theme = theme; }
+        public ObjectThemeLayer(string name, string alias, ITheme theme) : base(name, alias, LayerType.Normal) { Theme = theme; }
         public ITheme Theme { get; private set; }
     }
 
@@ -829,7 +829,7 @@ namespace MapInfo.Mapping.Thematics
 
     public class PieTheme : ITheme
     {
-        internal PieTheme(Table table, params string[] expressions) { Table = table; Categories = new MultiVariableThemeCategories(expressions); }
+        public PieTheme(Table table, params string[] expressions) { Table = table; Categories = new MultiVariableThemeCategories(expressions); }
         public Table Table { get; private set; }
         public MultiVariableThemeCategories Categories { get; private set; }
         public BaseLineStyle BorderLineStyle { get; set; }
@@ -858,7 +858,7 @@ namespace MapInfo.Mapping.Thematics
         DotDensitySize dotSize;
         double valuePerDot;
 
-        internal DotDensityTheme(Table table, string expression) { Table = table; LegendRow = new LegendRow(expression); }
+        public DotDensityTheme(Table table, string expression) { Table = table; LegendRow = new LegendRow(expression); }
         public Table Table { get; private set; }
         public LegendRow LegendRow { get; private set; }
         public event EventHandler Changed;
