@@ -546,17 +546,18 @@ namespace LANVARIO.Map.Manager
         /// </summary>
         public string GetPieCoulmn()
         {
-            return GetPieCoulmn(false);
+            return string.Join(", ", GetPieCoulmn(false));
         }
 
         /// <summary>
-        /// The names of the pie's data layers, separated by commas; fromLastPie reads the pie
-        /// before the last change.
+        /// The names of the pie's data layers in slice order; slicesOnly leaves out a "Current
+        /// File: Active Filter" without an expression, which makes no slice.
         /// </summary>
-        public string GetPieCoulmn(bool fromLastPie)
+        public string[] GetPieCoulmn(bool slicesOnly)
         {
-            Dictionary<string, DemogVars> columns = fromLastPie ? LastPieColumnsInformation : PieColumnsInformation;
-            return string.Join(", ", columns.Values.Select(column => column.VarName).ToArray());
+            return PieColumnsInformation.Values
+                .Where(column => !slicesOnly || !(column.VarName == "Current File: Active Filter" && string.IsNullOrEmpty(column.AggregateExpr)))
+                .Select(column => column.VarName).ToArray();
         }
 
         #endregion
