@@ -60,7 +60,7 @@ namespace MapInfo.Windows.Controls
     public class RadioButton : System.Windows.Forms.RadioButton { }
     public class TabControl : System.Windows.Forms.TabControl { }
     public class TextBox : System.Windows.Forms.TextBox { }
-    public class ColorListBox : ListBox { }
+    public class ColorListBox : ListBox { public System.Drawing.Color SelectedColor { get; set; } }
 
     public class NumericComboBox : ComboBox { public double MaximumValue { get; set; } }
 
@@ -341,10 +341,4 @@ namespace MapInfo.Windows.Dialogs
     public class LineStyleDlg : StyleDialog { public BaseLineStyle LineStyle { get; set; } = new SimpleLineStyle(); }
     public class SymbolStyleDlg : StyleDialog { public BasePointStyle SymbolStyle { get; set; } = new SimpleVectorPointStyle(); }
     public class TextStyleDlg : StyleDialog { public MapInfo.Styles.Font FontStyle { get; set; } = new MapInfo.Styles.Font(); }
-
-    public class LabelPreferencesDialog : StyleDialog
-    {
-        public LabelPreferencesDialog(Map map) { }
-        public LabelSource LabelSource { get; set; }
-    }
 }
