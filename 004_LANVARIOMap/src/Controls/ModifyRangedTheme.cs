@@ -21,7 +21,7 @@ namespace LANVARIO.Map.Controls
         private readonly MapControl _mapControl;
         private readonly ThemeLegendFrame _frame;
         private LegendsFrameThemeSettings _defaultFrameSettings;
-        private double _roundBy;
+        private decimal _roundBy;
 
         /// <summary>
         /// The theme the dialog modifies.
@@ -43,7 +43,7 @@ namespace LANVARIO.Map.Controls
             this.modifyThemeLegendControl.Setup(_frame);
             this.Controls.Find("buttonDefaults", true)[0].Click += new EventHandler(btnRestoreDefault_Click);
 
-            _roundBy = theme.RoundBy;
+            _roundBy = Convert.ToDecimal(theme.RoundBy);
             ShowThemeSettings();
             RangeThemeFrame = FrameSettings();
         }
@@ -74,7 +74,7 @@ namespace LANVARIO.Map.Controls
         /// The value ranges are rounded to. It is kept while rounding is off, so turning rounding
         /// on again uses it.
         /// </summary>
-        public double RoundBy
+        public decimal RoundBy
         {
             get { return _roundBy; }
         }
@@ -85,7 +85,7 @@ namespace LANVARIO.Map.Controls
             this.numericUpDownRangeCount.Value = rangedTheme.Bins.Count;
             this.chkAllowEmptyRange.Checked = rangedTheme.AllowEmptyRanges;
             this.chkRoundBy.Checked = rangedTheme.Rounding;
-            this.numericUpDownRoundBy.Value = Convert.ToDecimal(_roundBy);
+            this.numericUpDownRoundBy.Value = _roundBy;
             this.numericUpDownRoundBy.Enabled = rangedTheme.Rounding;
         }
 
@@ -191,10 +191,10 @@ namespace LANVARIO.Map.Controls
         /// <summary>
         /// Keeps a round-by value while the theme itself does not round.
         /// </summary>
-        public void RestoreRoundBy(double roundBy)
+        public void RestoreRoundBy(decimal roundBy)
         {
             _roundBy = roundBy;
-            this.numericUpDownRoundBy.Value = Convert.ToDecimal(roundBy);
+            this.numericUpDownRoundBy.Value = roundBy;
         }
 
         /// <summary>
@@ -204,8 +204,8 @@ namespace LANVARIO.Map.Controls
         public void RecalculateThemes()
         {
             rangedTheme.AllowEmptyRanges = this.chkAllowEmptyRange.Checked;
-            _roundBy = Convert.ToDouble(this.numericUpDownRoundBy.Value);
-            rangedTheme.RoundBy = this.chkRoundBy.Checked ? _roundBy : 0;
+            _roundBy = this.numericUpDownRoundBy.Value;
+            rangedTheme.RoundBy = this.chkRoundBy.Checked ? Convert.ToDouble(_roundBy) : 0;
             rangedTheme.Recompute();
             rangedTheme.RecomputeBins();
             rangedTheme.RecomputeStyles();
