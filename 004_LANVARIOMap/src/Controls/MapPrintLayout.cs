@@ -140,53 +140,53 @@ namespace LANVARIO.Map.Controls
 
         public LayoutValue MapLayout
         {
-            get { return Layout(PrintLayoutKeys.MapLayout); }
+            get { return LayoutOf(PrintLayoutKeys.MapLayout); }
             set { _layouts[PrintLayoutKeys.MapLayout] = value; }
         }
 
         public TitleLayoutValue TitleLegendLayout
         {
-            get { return Layout(PrintLayoutKeys.TitleLegendLayout) as TitleLayoutValue; }
+            get { return LayoutOf(PrintLayoutKeys.TitleLegendLayout) as TitleLayoutValue; }
             set { _layouts[PrintLayoutKeys.TitleLegendLayout] = value; }
         }
 
         public LayoutValue RangeThemeLegendLayout
         {
-            get { return Layout(PrintLayoutKeys.RangeThemeLegendLayout); }
+            get { return LayoutOf(PrintLayoutKeys.RangeThemeLegendLayout); }
             set { _layouts[PrintLayoutKeys.RangeThemeLegendLayout] = value; }
         }
 
         public LayoutValue PieThemeLegendLayout
         {
-            get { return Layout(PrintLayoutKeys.PieThemeLegendLayout); }
+            get { return LayoutOf(PrintLayoutKeys.PieThemeLegendLayout); }
             set { _layouts[PrintLayoutKeys.PieThemeLegendLayout] = value; }
         }
 
         public LayoutValue DotDensityThemeLegendLayout
         {
-            get { return Layout(PrintLayoutKeys.DotDensityThemeLegendLayout); }
+            get { return LayoutOf(PrintLayoutKeys.DotDensityThemeLegendLayout); }
             set { _layouts[PrintLayoutKeys.DotDensityThemeLegendLayout] = value; }
         }
 
         public LayoutValue OverlayThemeLegendLayout
         {
-            get { return Layout(PrintLayoutKeys.OverlayThemeLegendLayout); }
+            get { return LayoutOf(PrintLayoutKeys.OverlayThemeLegendLayout); }
             set { _layouts[PrintLayoutKeys.OverlayThemeLegendLayout] = value; }
         }
 
         public LayoutValue CartographicLegendLayout
         {
-            get { return Layout(PrintLayoutKeys.CartographicLegendLayout); }
+            get { return LayoutOf(PrintLayoutKeys.CartographicLegendLayout); }
             set { _layouts[PrintLayoutKeys.CartographicLegendLayout] = value; }
         }
 
         public LayoutValue AssessmentMapLayout
         {
-            get { return Layout(PrintLayoutKeys.AssessmentMapLegendLayout); }
+            get { return LayoutOf(PrintLayoutKeys.AssessmentMapLegendLayout); }
             set { _layouts[PrintLayoutKeys.AssessmentMapLegendLayout] = value; }
         }
 
-        private LayoutValue Layout(PrintLayoutKeys key)
+        private LayoutValue LayoutOf(PrintLayoutKeys key)
         {
             LayoutValue value;
             return _layouts.TryGetValue(key, out value) ? value : null;
@@ -268,7 +268,7 @@ namespace LANVARIO.Map.Controls
             Control map = _mapControl.Map;
             if (_mapImage == null)
             {
-                _mapImage = Capture(map);
+                _mapImage = PictureOf(map);
             }
             int mapTop = margin + 70;
             int mapHeight = this.panelPage.Height - mapTop - margin;
@@ -285,7 +285,7 @@ namespace LANVARIO.Map.Controls
                     Control[] found = _mapControl.Controls.Find(source.Value, true);
                     if (found.Length > 0 && found[0].Visible && found[0].Width > 0 && found[0].Height > 0)
                     {
-                        Image legend = Capture(found[0]);
+                        Image legend = PictureOf(found[0]);
                         AddItem(source.Key, legend, new Rectangle(legendLeft, legendTop, found[0].Width, found[0].Height));
                         legendTop += found[0].Height + 10;
                     }
@@ -293,7 +293,7 @@ namespace LANVARIO.Map.Controls
             }
         }
 
-        private static Image Capture(Control control)
+        private static Image PictureOf(Control control)
         {
             Bitmap picture = new Bitmap(Math.Max(1, control.Width), Math.Max(1, control.Height));
             control.DrawToBitmap(picture, new Rectangle(Point.Empty, picture.Size));
