@@ -15,7 +15,7 @@ using LANVARIO.Map.Events;
 using LANVARIO.Map.Manager;
 using System.ComponentModel;
 using MapInfo.Tools;
-using TALLENEX.Wiz.Context;
+using WKFS.Wiz.Context;
 using System.Drawing;
 using System.Windows.Forms;
 using System.Reflection;
@@ -698,8 +698,8 @@ namespace LANVARIO.Map
                         SlidebarStyle = setting.SlidebarStyle;
                         pmmTimeScaleMaps.SelectedTimeScaleValue = setting.SelectedTimeScaleValue;
 
-                        // Any style other than AsOfMonth is restored by quarter and year.
-                        if (SlidebarStyle == RangeType.AsOfMonth)//as of month
+                        // Any style other than SingleYear is restored by quarter and year.
+                        if (SlidebarStyle == SlidebarStyle.SingleYear)//as of month
                         {
                             pmmTimeScaleMaps.RestoreTimeScaleDataByMonth(selectedTimeScale.Month);
                         }

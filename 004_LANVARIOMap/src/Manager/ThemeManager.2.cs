@@ -222,7 +222,7 @@ namespace LANVARIO.Map.Manager
                     // Each fill style is keyed by its position ("0", "1", ...), which keeps the
                     // order of the pie slices. The counter goes up once per interior written, so
                     // the keys stay contiguous.
-                    SQLDBManager.Instance.InsertMapsThemeSettingsIntoDB(serializedString, savedMapID, LANVARIO.Map.Entities.MapsThemeKeys.ThemePieFillStyles, (i++).ToString());
+                    SQLDBManager.Instance.InsertMapsThemeSettingsIntoDB(serializedString, savedMapID, LANVARIO.Map.Entities.MapsThemeKeys.ThemePieFillStyle, (i++).ToString());
                 }
             }
             if (ThemePieExpression != null && ThemePieExpression.Count > 0)
@@ -244,7 +244,7 @@ namespace LANVARIO.Map.Manager
           
             if (this.themeOverlayRange != null)
             {
-                RangeThemeSettings settings = new RangeThemeSettings();
+                RangeThemeChangeSettings settings = new RangeThemeChangeSettings();
                 settings.CreateRangedTheme = true;
                 settings.DistributionMethod = themeOverlayRange.Distribution.ToString();
                 // The saved range count is the number of bins that exist now, not a separately
@@ -253,7 +253,7 @@ namespace LANVARIO.Map.Manager
                 settings.NumRanges = themeOverlayRange.Bins.Count;
                 settings.AllowEmptyRanges = themeOverlayRange.AllowEmptyRanges;
                 settings.Rounding = themeOverlayRange.Rounding;
-                settings.RoundBy = themeOverlayRange.RoundBy;
+                settings.RoundBy = (decimal)themeOverlayRange.RoundBy;
                 // When rounding is off, a nonzero RoundBy from the open overlay dialog replaces
                 // the theme's own value. A zero from the dialog is read as "not set" and leaves
                 // the theme's RoundBy in place.
@@ -266,7 +266,7 @@ namespace LANVARIO.Map.Manager
                 string serializedString = string.Empty;
                 using (MemoryStream stream = new MemoryStream())
                 {
-                    XmlSerializer xmlSerializer = new XmlSerializer(typeof(RangeThemeSettings));
+                    XmlSerializer xmlSerializer = new XmlSerializer(typeof(RangeThemeChangeSettings));
                     xmlSerializer.Serialize(stream, settings);
                     serializedString = MapState.UTF8ByteArrayToString(stream.ToArray());
                     stream.Flush();
