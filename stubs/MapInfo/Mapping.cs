@@ -775,7 +775,7 @@ namespace MapInfo.Mapping.Thematics
         public Table Table { get { return layer.Table; } }
         public ModifierThemeBins Bins { get; private set; }
         public ModifierThemeBin AllOthersBin { get; private set; }
-        public DistributionMethod Distribution { get; private set; }
+        public DistributionMethod Distribution { get; set; }
         public bool AllowEmptyRanges { get; set; }
         public StylePart ApplyStylePart { get; set; }
         public bool Inflected { get; set; }
