@@ -2444,6 +2444,13 @@ namespace LANVARIO.Map.Manager
 						if (MapControl != null)
 						{
 							loader.Load(MapControl.Map.Map);
+							// The default map's layers in their order, from which the layer
+							// control puts back a layer that went missing.
+							MapState.DefaultMapLayer1 = new List<MapInfo.Mapping.IMapLayer>();
+							foreach (MapInfo.Mapping.IMapLayer layer in MapControl.Map.Map.Layers)
+							{
+								MapState.DefaultMapLayer1.Add(layer);
+							}
 							MapControl.LoadLegend();
 						}
 						else if (MapInfoMap != null)
