@@ -110,9 +110,10 @@ namespace LANVARIO.Map.Controls
     private void RemoveClickEvent(LanvarioSideLegendItem lanvarioLegendItem)
     {
       // Uses reflection to remove every Click handler stored on the item under Control's private
-      // EventClick key. This depends on the Windows Forms private members EventClick and Events
-      // keeping these names.
-      object eventClick = typeof(Control).GetField("EventClick", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Static).GetValue(lanvarioLegendItem);
+      // EventClick key (ClickEvent in Mono's Windows Forms). This depends on the Windows Forms
+      // private members EventClick or ClickEvent and Events keeping these names.
+      System.Reflection.BindingFlags privateStatic = System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Static;
+      object eventClick = (typeof(Control).GetField("EventClick", privateStatic) ?? typeof(Control).GetField("ClickEvent", privateStatic)).GetValue(lanvarioLegendItem);
       System.ComponentModel.EventHandlerList eventHandlerList = (EventHandlerList)lanvarioLegendItem.GetType().GetProperty("Events", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(lanvarioLegendItem, null);
       eventHandlerList.RemoveHandler(eventClick, eventHandlerList[eventClick]);
     }
