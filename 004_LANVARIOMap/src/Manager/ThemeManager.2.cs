@@ -259,7 +259,7 @@ namespace LANVARIO.Map.Manager
                 // the theme's RoundBy in place.
                 if (!settings.Rounding && modifyThematicOverLayThemeDlg != null && modifyThematicOverLayThemeDlg.RoundBy != 0)
                 {
-                    settings.RoundBy = (decimal)modifyThematicOverLayThemeDlg.RoundBy;
+                    settings.RoundBy = modifyThematicOverLayThemeDlg.RoundBy;
                 }
                 settings.SpreadBy = themeOverlayRange.SpreadBy.ToString();
 

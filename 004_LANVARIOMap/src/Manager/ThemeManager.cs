@@ -1065,7 +1065,7 @@ namespace LANVARIO.Map.Manager {
                     modifyRangedThemeDlg.RestoreLegendsFrameThemeSettings(_RangeFrameThemeSettings, _RangeFrameThemeSettings.UseAsTemplate);
                     modifyRangedThemeDlg.RestoreDefaultTheme();
                     if (!_RangeThemeSettings.Rounding)
-                        modifyRangedThemeDlg.RestoreRoundBy((double)_RangeThemeSettings.RoundBy);
+                        modifyRangedThemeDlg.RestoreRoundBy(_RangeThemeSettings.RoundBy);
                 }
                 // On a hidden layer the theme is attached but not applied. The name
                 // "NotApplyOnMap" routes the next call to the branch below.
