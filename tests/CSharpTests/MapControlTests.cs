@@ -1,6 +1,7 @@
 using System.Collections;
 using System.Drawing;
 using System.IO;
+using System.Reflection;
 using System.Windows.Forms;
 using System.Xml.Serialization;
 using LANVARIO.Map.Controls;
@@ -96,6 +97,23 @@ namespace CSharpTests
             Assert.AreEqual(CheckState.Indeterminate, alone.CheckState);
             alone.Checked = true;
             Assert.AreEqual(CheckState.Checked, alone.CheckState);
+        }
+
+        [Test]
+        public void APressOnALegendItemReachesTheLegendControlWithThePictureAsSender()
+        {
+            LANVARIOLegendControl legend = new LANVARIOLegendControl();
+            LanvarioSideLegendItem item = new LanvarioSideLegendItem(new Bitmap(40, 30), string.Empty);
+            object pressed = null;
+            legend.MousePressEvent += (sender, e) => pressed = sender;
+            legend.Add(item);
+
+            typeof(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic | BindingFlags.Instance)
+                .Invoke(item.Image, new object[] { new MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0) });
+
+            // MapControl drags the legend control it finds up the picture's parents.
+            Assert.AreSame(item.Image, pressed);
+            Assert.AreSame(legend, (((PictureBox)pressed).Parent as LanvarioSideLegendItem).Parent.Parent);
         }
 
         [Test]
