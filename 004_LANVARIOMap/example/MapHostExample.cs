@@ -33,6 +33,7 @@ namespace MapHostExample
     {
         private readonly MapToolbarControl toolbar1 = new MapToolbarControl { Dock = DockStyle.Top };
         private readonly MapControl map1 = new MapControl { Dock = DockStyle.Fill };
+        private Configuration config;
 
         public MapHostForm()
         {
@@ -66,15 +67,15 @@ namespace MapHostExample
             map1.BranchLocationEvent += map1_BranchLocationReport;
             map1.ShowFilterDialog += map1_ShowFilterDialog;
 
+            AssignContextToMapControl();
             map1.MapDataPath = FullPath(Setting("MapDataPath"));
             map1.CRAMapDataPath = FullPath(Setting("CRAMapDataPath"));
-            AssignContextToMapControl();
             map1.LoadDefaultMap();
         }
 
-        private static string Setting(string key)
+        private string Setting(string key)
         {
-            return ConfigurationManager.AppSettings[key];
+            return config.AppSettings.Settings[key].Value;
         }
 
         /// <summary>
@@ -89,9 +90,10 @@ namespace MapHostExample
         {
             try
             {
+                config = ConfigurationManager.OpenExeConfiguration(ConfigurationUserLevel.None);
                 // No licences: nothing here grants the premium map.
                 map1.CurrentUser = new UserInfo { Id = int.Parse(Setting("UserId")), Name = Setting("UserName") };
-                map1.DefaultConnectionString = ConfigurationManager.ConnectionStrings["MapDatabase"].ConnectionString;
+                map1.DefaultConnectionString = config.ConnectionStrings.ConnectionStrings["MapDatabase"].ConnectionString;
                 map1.DefaultCensusYear = int.Parse(Setting("CensusYear"));
                 map1.DefaultActivityYear = int.Parse(Setting("ActivityYear"));
                 map1.DefaultLar = new DefaultLarInfo
@@ -115,8 +117,6 @@ namespace MapHostExample
         /// </summary>
         private void map1_RefreshMapClicked(object sender, RefreshMapClickedEventArgs e)
         {
-            ConfigurationManager.RefreshSection("appSettings");
-            ConfigurationManager.RefreshSection("connectionStrings");
             AssignContextToMapControl();
         }
 
