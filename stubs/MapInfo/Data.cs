@@ -428,8 +428,8 @@ namespace MapInfo.Engine
     public struct PaperSize
     {
         public PaperSize(double width, PaperUnit unit) : this() { Width = width; Unit = unit; }
-        public double Width { get; private set; }
-        public PaperUnit Unit { get; private set; }
+        public double Width { get; set; }
+        public PaperUnit Unit { get; set; }
     }
 
     public interface ISession

@@ -39,7 +39,7 @@ namespace MapInfo.Mapping
     {
         public VisibleRange(double min, double max, DistanceUnit unit) : this() { Unit = unit; }
         public VisibleRangeType Type { get { return VisibleRangeType.Zoom; } }
-        public DistanceUnit Unit { get; private set; }
+        public DistanceUnit Unit { get; set; }
     }
 
     static class Named

@@ -24,7 +24,7 @@ namespace MapInfo.Styles
 
     public abstract class Style
     {
-        public bool IsApplyAll { get; private set; }
+        public bool IsApplyAll { get; set; }
         public void SetApplyAll() { IsApplyAll = true; }
         public Style Clone() { return DeepCopy(); }
         internal virtual Style DeepCopy() { return (Style)MemberwiseClone(); }
@@ -256,8 +256,8 @@ namespace MapInfo.Text
 
     public enum Alignment { TopLeft, Center, MiddleRight, BottomLeft, BelowCenter, BelowRight }
     public enum CalloutLineType { Straight, SmartLine }
-    public enum Justification { }
-    public enum RelativeOrientation { }
+    public enum Justification { Default }
+    public enum RelativeOrientation { Default }
     public enum Spacing { Normal }
 
     public interface ICalloutLine
