@@ -115,13 +115,8 @@ Public Class frmMain
         ' "H0000012345_1_2015x.enc".
         newFileName &= frmComplete.rid & "_" & frmComplete.agencyCode & "_" & frmComplete.year & "x.enc"
 
-        ' GetDirectoryName already ends in a backslash for a drive root such as "C:\", so a second
-        ' one is not added.
-        If GetDirectoryName(fileName).EndsWith("\") Then
-            newFileName = GetDirectoryName(fileName) & newFileName
-        Else
-            newFileName = GetDirectoryName(fileName) & "\" & newFileName
-        End If
+        ' Combine adds the folder separator of the system unless the folder, such as a drive root, ends in one.
+        newFileName = Combine(GetDirectoryName(fileName), newFileName)
 
         If File.Exists(newFileName) Then
             ' Answering No returns before anything is locked, so the form stays usable.

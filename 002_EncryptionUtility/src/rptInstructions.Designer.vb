@@ -1,5 +1,5 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
-Public Class rptInstructions
+Partial Public Class rptInstructions
     Inherits GrapeCity.ActiveReports.SectionReport
 
     'NOTE: The following procedure is required by the ActiveReports Designer

@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Layout is in the designer file; tbMessage is Friend and never grows.
 ''' </summary>
-Public Class rptInstructions
+Partial Public Class rptInstructions
 
 End Class

@@ -33,13 +33,14 @@ Public Class ReportDocument
     Public Property PageWidth As Single
     Public Property PageHeight As Single
 
-    ''' <summary>Draws a page with its top left corner at the graphics' origin, in inches.</summary>
-    Public Sub DrawPage(ByVal g As Graphics, ByVal index As Integer)
-        g.PageUnit = GraphicsUnit.Inch
+    ''' <summary>Draws a page with its top left corner at the graphics' origin, scaled to the graphics' units.</summary>
+    Public Sub DrawPage(ByVal g As Graphics, ByVal index As Integer, ByVal unitsPerInch As Single)
         For Each item As PageItem In Pages(index).Items
-            Using f As New StringFormat()
+            ' NoClip: Mono's printing graphics report an empty clip, which would hide text drawn in a rectangle.
+            Using f As New StringFormat(StringFormatFlags.NoClip)
                 f.Alignment = item.Alignment
-                g.DrawString(item.Text, item.Font, Brushes.Black, item.Bounds, f)
+                Dim b As RectangleF = item.Bounds
+                g.DrawString(item.Text, item.Font, Brushes.Black, New RectangleF(b.X * unitsPerInch, b.Y * unitsPerInch, b.Width * unitsPerInch, b.Height * unitsPerInch), f)
             End Using
         Next
     End Sub
@@ -62,6 +63,7 @@ Public Class SectionReport
 
     Private page As ReportPage
     Private y As Single
+    ''' <summary>Measures text in pixels, the one unit that Mono's MeasureString keeps.</summary>
     Private measure As Graphics
 
     Public Sub Run()
@@ -77,7 +79,6 @@ Public Class SectionReport
         Document.PageHeight = PageSettings.PaperHeight
         Using bmp As New Bitmap(1, 1)
             measure = Graphics.FromImage(bmp)
-            measure.PageUnit = GraphicsUnit.Inch
             NewPage()
             Place(Of GroupHeader)(Nothing)
             For Each row As DataRow In Rows()
@@ -122,7 +123,7 @@ Public Class SectionReport
                 If Not c.Visible Then Continue For
                 Dim item As New PageItem With {.Text = c.PrintedText(Me, Document.Pages.Count), .Font = c.Font, .Alignment = c.Align,
                                                .Bounds = New RectangleF(Margin + c.Location.X, c.Location.Y, c.Size.Width, c.Size.Height)}
-                If c.Grows Then item.Bounds.Height = Math.Max(c.Size.Height, measure.MeasureString(item.Text, c.Font, c.Size.Width).Height)
+                If c.Grows Then item.Bounds.Height = Math.Max(c.Size.Height, measure.MeasureString(item.Text, c.Font, CInt(c.Size.Width * measure.DpiX)).Height / measure.DpiY)
                 height = Math.Max(height, item.Bounds.Bottom)
                 placed.Add(item)
             Next
@@ -150,6 +151,7 @@ Public Module PrintExtension
         Using pd As New PrintDocument()
             pd.DocumentName = document.Name
             If document.Printer.PrinterName <> "" Then pd.PrinterSettings = document.Printer
+            pd.DefaultPageSettings.PaperSize = New PaperSize("Report", CInt(document.PageWidth * 100), CInt(document.PageHeight * 100))
             If showPrintDialog Then
                 Using dlg As New PrintDialog()
                     dlg.Document = pd
@@ -159,7 +161,9 @@ Public Module PrintExtension
             If Not showProgressDialog Then pd.PrintController = New StandardPrintController()
             Dim index As Integer = 0
             AddHandler pd.PrintPage, Sub(sender, e)
-                                         If index < document.Pages.Count Then document.DrawPage(e.Graphics, index)
+                                         ' In points, text and shapes land alike under Mono's printing as elsewhere.
+                                         e.Graphics.PageUnit = GraphicsUnit.Point
+                                         If index < document.Pages.Count Then document.DrawPage(e.Graphics, index, 72)
                                          index += 1
                                          e.HasMorePages = index < document.Pages.Count
                                      End Sub

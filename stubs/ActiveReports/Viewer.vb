@@ -56,11 +56,10 @@ Namespace Viewer.Win
                 Dim top As Integer = AutoScrollPosition.Y + Gap + i * (size.Height + Gap)
                 Dim left As Integer = AutoScrollPosition.X + Gap
                 e.Graphics.ResetTransform()
-                e.Graphics.PageUnit = GraphicsUnit.Pixel
                 e.Graphics.FillRectangle(Brushes.White, left, top, size.Width, size.Height)
                 e.Graphics.DrawRectangle(Pens.Gray, left, top, size.Width, size.Height)
                 e.Graphics.TranslateTransform(left, top)
-                _document.DrawPage(e.Graphics, i)
+                _document.DrawPage(e.Graphics, i, e.Graphics.DpiX)
             Next
         End Sub
     End Class
