@@ -6,6 +6,6 @@ Module Program
     <STAThread()>
     Sub Main()
         Application.EnableVisualStyles()
-        Application.Run(New Form())
+        Application.Run(New frmExampleMain())
     End Sub
 End Module

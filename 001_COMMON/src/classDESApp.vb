@@ -21,9 +21,10 @@ Public Class classDESApp
     Public Shared Function GetSubmissionList() As List(Of String)
         Dim result As List(Of String) = New List(Of String)
         Try
-            ' Relative path, resolved against the current working directory. The template.sdf kept
-            ' in the same folder also matches, so "template" is returned too.
-            Dim files As String() = Directory.GetFiles("Data", "*.sdf")
+            ' Relative path, resolved against the current working directory: the "data" folder where
+            ' classSubmission keeps the files. The template.sdf kept there also matches, so "template"
+            ' is returned too.
+            Dim files As String() = Directory.GetFiles("data", "*.sdf")
 
             For Each f As String In files
                 Dim s As String = Path.GetFileNameWithoutExtension(f)
