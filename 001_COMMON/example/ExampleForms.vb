@@ -6,6 +6,7 @@ Public Class ExampleSubmissionManager
     Inherits frmSubmissionManager
 
     Public Property OpenTransmittal As Boolean
+    Public Property ExitProgram As Boolean
 
     Protected Overrides Sub btnOpen_Click(ByVal sender As Object, ByVal e As EventArgs)
         classDESApp.submission = New ExampleSubmission()
@@ -19,6 +20,13 @@ Public Class ExampleSubmissionManager
         classDESApp.submission = New ExampleSubmission()
         OpenTransmittal = True
         MyBase.btnNew_Click(sender, e)
+    End Sub
+
+    ''' <summary>The base also closes the owner from inside this modal dialog, which under Mono leaves the program's
+    ''' message loop running with no window; the owner closes itself once the dialog has returned instead.</summary>
+    Protected Overrides Sub btnExit_Click(ByVal sender As Object, ByVal e As EventArgs)
+        ExitProgram = True
+        Me.Close()
     End Sub
 
     Protected Overrides Sub btnAdvanced_Click(ByVal sender As Object, ByVal e As EventArgs)

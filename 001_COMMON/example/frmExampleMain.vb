@@ -48,6 +48,7 @@ Public Class frmExampleMain
     Private Sub SubmissionManager()
         Using manager As New ExampleSubmissionManager
             manager.ShowDialog(Me)
+            If manager.ExitProgram Then BeginInvoke(New MethodInvoker(AddressOf Close))
             If manager.OpenTransmittal Then Transmittal()
         End Using
     End Sub

@@ -20,7 +20,7 @@ Public Class frmSubmissionManager
                 Try
                     ' File.Delete does not throw for a missing file, so the entry is still removed
                     ' from the list.
-                    System.IO.File.Delete("data\" + lbSubmissions.SelectedItem + ".sdf")
+                    System.IO.File.Delete("data/" + lbSubmissions.SelectedItem + ".sdf")
                     lbSubmissions.Items.Remove(lbSubmissions.SelectedItem)
                 Catch ex As Exception
                     ' The delete threw before the entry was removed, so SelectedItem still names

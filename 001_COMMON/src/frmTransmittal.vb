@@ -255,7 +255,7 @@ Public Class frmTransmittal
                     If TS.status <> classTransmittal.TSStatus.Incomplete Then
                         ' Cancelling an add removes the data file named RID-agency-year.sdf, e.g.
                         ' "0000012345-1-2019.sdf", unless the sheet is still Incomplete.
-                        IO.File.Delete("data\" & TS.RID & "-" & TS.agencyCode & "-" & TS.year & ".sdf")
+                        IO.File.Delete("data/" & TS.RID & "-" & TS.agencyCode & "-" & TS.year & ".sdf")
                     End If
                     Me.Close()
                 End If

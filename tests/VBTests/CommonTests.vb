@@ -1,5 +1,6 @@
 Imports System.ComponentModel
 Imports System.Data.SqlServerCe
+Imports System.Windows.Forms
 Imports DataEntryExample
 
 ''' <summary>
@@ -30,7 +31,7 @@ Public Class CommonTests
         Return classDESApp.submission
     End Function
 
-    Private Shared Sub Execute(ByVal file As String, ByVal sql As String, ParamArray values As Object())
+    Private Shared Function Execute(ByVal file As String, ByVal sql As String, ParamArray values As Object()) As Object
         Dim cn As New SqlCeConnection("Data Source=" & file & ";Max Database Size = 4000;")
         cn.Open()
         Dim cmd As SqlCeCommand = cn.CreateCommand()
@@ -38,9 +39,9 @@ Public Class CommonTests
         For Each v As Object In values
             cmd.Parameters.AddWithValue("", v)
         Next
-        cmd.ExecuteNonQuery()
+        Execute = cmd.ExecuteScalar()
         cn.Close()
-    End Sub
+    End Function
 
     <Test>
     Public Sub CensusData_ReadsRowsOfTheSubmissionsCensusYear()
@@ -53,12 +54,84 @@ Public Class CommonTests
     End Sub
 
     <Test>
-    Public Sub GenerateDB_CopiesTheSubmissionDatabase()
-        Dim target As String = Path.Combine(folder, "copy.sdf")
+    Public Sub AdvancedOptions_GenerateDBCopiesASubmissionOutAndLoadDBLoadsItBack()
+        Dim target As String = Path.Combine(folder, "0123456789-9-2022.sdf")
         NewSubmission("First Bank")
 
         Assert.IsTrue(classAdvancedOptions.GenerateDB("data/0123456789-9-2022.sdf", target))
-        Assert.AreEqual("First Bank", classSubmission.GetInstitutionFromFile(target))
+        File.Delete("data/0123456789-9-2022.sdf")
+        Assert.IsTrue(classAdvancedOptions.LoadDB(target))
+        Assert.AreEqual("First Bank", classSubmission.GetInstitutionFromFile("data/0123456789-9-2022.sdf"))
+    End Sub
+
+    <Test>
+    Public Sub Submission_IsNamedAfterItsTransmittalAndRenamedWhenAKeyFieldChanges()
+        Dim submission As ExampleSubmission = NewSubmission("First Bank")
+        Assert.AreEqual("data/0123456789-9-2022.sdf", submission.Filename)
+
+        Dim ts As classTransmittal = submission.Transmittal
+        ts.agencyCode = "3"
+        Assert.IsTrue(submission.UpdateTransmittal(ts))
+        Assert.AreEqual({"0123456789-3-2022", "template"}, classDESApp.GetSubmissionList().OrderBy(Function(n) n))
+        Assert.AreEqual("First Bank", classSubmission.GetInstitutionFromFile("data/0123456789-3-2022.sdf"))
+    End Sub
+
+    <Test>
+    Public Sub Backups_NeedTheFolderAreNumberedKeptToTheRetentionCountAndRestore()
+        NewSubmission("First Bank")
+        classDESApp.strAutobackDir = "Autoback/"
+        classDESApp.intBackRet = 2
+        classDESApp.strBackFreq = "ALWAYS"
+        Assert.AreEqual(BackupReturn.BadPath, classSubmission.CreateBackupFile("0123456789-9-2022", False))
+
+        Directory.CreateDirectory("Autoback")
+        For i As Integer = 1 To 4
+            ' Each backup is of a later edit: a copy keeps the time its source was last written.
+            File.SetLastWriteTime("data/0123456789-9-2022.sdf", Date.Now.AddMinutes(i - 10))
+            Assert.AreEqual(BackupReturn.Success, classSubmission.CreateBackupFile("0123456789-9-2022", False))
+        Next
+        Assert.AreEqual({"0123456789-9-2022-3.abk", "0123456789-9-2022-4.abk"}, Directory.GetFiles("Autoback").Select(Function(f) Path.GetFileName(f)).OrderBy(Function(n) n))
+
+        File.Delete("data/0123456789-9-2022.sdf")
+        Assert.IsTrue(classSubmission.RestoreBackupFile("Autoback/0123456789-9-2022-4.abk"))
+        Assert.AreEqual("First Bank", classSubmission.GetInstitutionFromFile("data/0123456789-9-2022.sdf"))
+    End Sub
+
+    <Test>
+    Public Sub Export_CountsTheRecordsNotCompleteAndMarksTheExportedOnes()
+        Dim file As String = CStr(NewSubmission("First Bank").Filename)
+        Execute(file, "INSERT INTO LAR (loanNumber, STATUS) VALUES (?, ?), (?, ?)", "L1", "2", "L2", "3")
+        Assert.AreEqual(1, classExport.errorsExist(file, "LAR"))
+
+        Execute(file, "UPDATE LAR SET STATUS = ?", "2")
+        Assert.AreEqual(0, classExport.errorsExist(file, "LAR"))
+        classExport.setRecsAsEx(file, "LAR")
+        Assert.AreEqual(2, Execute(file, "SELECT COUNT(*) FROM LAR WHERE STATUS = ?", "4"))
+        Assert.AreEqual(classTransmittal.TSStatus.Exported, classDESApp.submission.Transmittal.status)
+    End Sub
+
+    <Test, Apartment(Threading.ApartmentState.STA)>
+    Public Sub Transmittal_SaveRefusesAMissingRequiredField()
+        Using main As New Form With {.IsMdiContainer = True, .MainMenuStrip = New MenuStrip()}
+            main.Controls.Add(main.MainMenuStrip)
+            main.Show()
+            classDESApp.mode = classDESApp.UserMode.Add
+            classDESApp.submission = New ExampleSubmission()
+            Dim sheet As New ExampleTransmittal With {.MdiParent = main}
+            sheet.Show()
+            sheet.txtRID.Text = "0123456789"
+            sheet.txtYear.Text = "2022"
+            sheet.txtInstCity.Text = "Springfield"
+            sheet.txtInstState.Text = "IL"
+            sheet.txtInstZipCode.Text = "62701"
+            sheet.txtContactName.Text = "Pat"
+
+            Using dialogs As New DialogAnswerer(DialogResult.OK)
+                sheet.tbsiSave.PerformClick()
+                StringAssert.StartsWith("This Transmittal Sheet is incomplete or contains errors.", dialogs.Messages.Last())
+            End Using
+            Assert.IsFalse(File.Exists("data/0123456789-1-2022.sdf"))
+        End Using
     End Sub
 
     <Test>
