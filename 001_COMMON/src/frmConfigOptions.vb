@@ -109,11 +109,11 @@ Public Class frmConfigOptions
         ' Any result other than Cancel is taken as a choice of folder.
         If fbd.ShowDialog <> Windows.Forms.DialogResult.Cancel Then
             pth = fbd.SelectedPath
-            ' This appends a trailing backslash when missing. For example, "C:\Data" has its last
-            ' "\" at 2, which is less than 6, so it becomes "C:\Data\". "C:\" has 2 = 2 and is
+            ' This appends the system's folder separator when missing. For example, "C:\Data" has its
+            ' last "\" at 2, which is less than 6, so it becomes "C:\Data\". "C:\" has 2 = 2 and is
             ' kept.
-            If (pth.LastIndexOf("\") < (pth.Length - 1)) Then
-                txtImExDir.Text = pth & "\"
+            If (pth.LastIndexOf(IO.Path.DirectorySeparatorChar) < (pth.Length - 1)) Then
+                txtImExDir.Text = pth & IO.Path.DirectorySeparatorChar
             Else
                 txtImExDir.Text = pth
             End If
@@ -131,15 +131,15 @@ Public Class frmConfigOptions
 
         ' The dialog opens at the same default folder that Load shows when nothing is stored.
         If txtAutoBackDir.Text = "" Then
-            fbd.SelectedPath = (System.Environment.CurrentDirectory & "\Autoback\")
+            fbd.SelectedPath = IO.Path.Combine(System.Environment.CurrentDirectory, "Autoback") & IO.Path.DirectorySeparatorChar
         Else
             fbd.SelectedPath = txtAutoBackDir.Text
         End If
 
         If fbd.ShowDialog <> Windows.Forms.DialogResult.Cancel Then
             pth = fbd.SelectedPath
-            If (pth.LastIndexOf("\") < (pth.Length - 1)) Then
-                txtAutoBackDir.Text = pth & "\"
+            If (pth.LastIndexOf(IO.Path.DirectorySeparatorChar) < (pth.Length - 1)) Then
+                txtAutoBackDir.Text = pth & IO.Path.DirectorySeparatorChar
             Else
                 txtAutoBackDir.Text = pth
             End If
@@ -188,8 +188,8 @@ Public Class frmConfigOptions
                 ' If import/export directory has been modified, display the new default directory
                 '****************************************************************************
                 If ImExDirChanged Then
-                    ' Must add a trailing backslash if a directory is changed
-                    If txtImExDir.Text.LastIndexOf("\") < (txtImExDir.TextLength - 1) Then txtImExDir.Text = txtImExDir.Text & "\"
+                    ' Must add a trailing folder separator if a directory is changed
+                    If txtImExDir.Text.LastIndexOf(IO.Path.DirectorySeparatorChar) < (txtImExDir.TextLength - 1) Then txtImExDir.Text = txtImExDir.Text & IO.Path.DirectorySeparatorChar
                     If MessageBox.Show("Default Import/Export Directory of '" & txtImExDir.Text & "'", "W A R N I N G", _
                     MessageBoxButtons.OKCancel, MessageBoxIcon.Information) = Windows.Forms.DialogResult.OK Then
                         ImExDirChanged = False
@@ -219,8 +219,8 @@ Public Class frmConfigOptions
                 ' If Image directory has been modified, display the new default directory
                 '****************************************************************************
                 If ABDirChanged = True Then
-                    ' Must add a trailing backslash if a directory is changed
-                    If txtAutoBackDir.Text.LastIndexOf("\") < (txtAutoBackDir.TextLength - 1) Then txtAutoBackDir.Text = txtAutoBackDir.Text & "\"
+                    ' Must add a trailing folder separator if a directory is changed
+                    If txtAutoBackDir.Text.LastIndexOf(IO.Path.DirectorySeparatorChar) < (txtAutoBackDir.TextLength - 1) Then txtAutoBackDir.Text = txtAutoBackDir.Text & IO.Path.DirectorySeparatorChar
                     If MessageBox.Show("Default Auto-backup Directory of '" & txtAutoBackDir.Text & "'", "W A R N I N G", _
                     MessageBoxButtons.OKCancel, MessageBoxIcon.Information) = Windows.Forms.DialogResult.OK Then
                         ABDirChanged = False
@@ -474,11 +474,11 @@ Public Class frmConfigOptions
         ' Files/Directories Tab - System Directories
         txtSubDir.Text = My.Settings.SubmissionDir
         txtCensusDir.Text = My.Settings.CensusDir
-        ' An empty stored path is shown as the working directory plus "\Autoback\". saveConfig
+        ' An empty stored path is shown as the working directory's Autoback folder. saveConfig
         ' writes the text box, so that default is stored on the next save even though ABDirChanged
         ' is not set.
         If My.Settings.AutoBackDir = "" Then
-            Me.txtAutoBackDir.Text = (System.Environment.CurrentDirectory & "\Autoback\")
+            Me.txtAutoBackDir.Text = IO.Path.Combine(System.Environment.CurrentDirectory, "Autoback") & IO.Path.DirectorySeparatorChar
         Else
             txtAutoBackDir.Text = My.Settings.AutoBackDir
         End If
