@@ -804,8 +804,8 @@ namespace LANVARIO.Map.Controls
             // the whole delegate stored under that key. This drops every Click handler on the
             // button, so item_Click ends up as the only handler and a reused button does not open
             // two dialogs per click. It depends on the Windows Forms internal names "EventClick"
-            // and "Events".
-            FieldInfo f1 = typeof(Control).GetField("EventClick", BindingFlags.Static | BindingFlags.NonPublic);
+            // ("ClickEvent" under Mono) and "Events".
+            FieldInfo f1 = typeof(Control).GetField("EventClick", BindingFlags.Static | BindingFlags.NonPublic) ?? typeof(Control).GetField("ClickEvent", BindingFlags.Static | BindingFlags.NonPublic);
             object obj = f1.GetValue(b);
             PropertyInfo pi = b.GetType().GetProperty("Events", BindingFlags.NonPublic | BindingFlags.Instance);
             EventHandlerList list = (EventHandlerList)pi.GetValue(b, null);

@@ -89,10 +89,10 @@ namespace LANVARIO.Map.Controls
         /// <param name="imageLegend"></param>  
         private void RemoveClickEvent(LanvarioSideLegendItem imageLegend)
         {
-            // This reaches WinForms internals: the private EventClick key and Events list. If
+            // This reaches WinForms internals: the private EventClick key (ClickEvent under Mono) and Events list. If
             // either name is not found, reflection returns null and this line throws.
-            object eventClick = typeof(Control)
-                .GetField("EventClick", BindingFlags.Static | BindingFlags.NonPublic)
+            object eventClick = (typeof(Control).GetField("EventClick", BindingFlags.Static | BindingFlags.NonPublic)
+                ?? typeof(Control).GetField("ClickEvent", BindingFlags.Static | BindingFlags.NonPublic))
                 .GetValue(imageLegend);
             EventHandlerList events = (EventHandlerList)imageLegend.GetType().GetProperty("Events",
                 BindingFlags.NonPublic | BindingFlags.Instance).GetValue(imageLegend, null);

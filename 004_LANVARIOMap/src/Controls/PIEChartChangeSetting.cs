@@ -175,16 +175,18 @@ namespace LANVARIO.Map.Controls
             }
         }
         /// <summary>
-        /// Removes every Click handler stored under Control's private static "EventClick" key in
+        /// Removes every Click handler stored under Control's private static "EventClick" key ("ClickEvent" under Mono) in
         /// the button's private Events list, so the handler added next is the only one. This relies
         /// on non-public WinForms members. If GetField or GetProperty finds nothing, it returns
         /// null and this method throws.
         /// </summary>
         private void RemoveClickEvent(StyleSampleBitmapButton b)
         {
-            object key = typeof(Control).GetField("EventClick",
+            object key = (typeof(Control).GetField("EventClick",
                 System.Reflection.BindingFlags.NonPublic |
-                System.Reflection.BindingFlags.Static).GetValue(b);
+                System.Reflection.BindingFlags.Static) ?? typeof(Control).GetField("ClickEvent",
+                System.Reflection.BindingFlags.NonPublic |
+                System.Reflection.BindingFlags.Static)).GetValue(b);
             System.Reflection.PropertyInfo eventHandlerListProperty =
             b.GetType().GetProperty("Events",
                 System.Reflection.BindingFlags.NonPublic |
