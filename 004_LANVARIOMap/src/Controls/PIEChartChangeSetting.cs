@@ -175,8 +175,8 @@ namespace LANVARIO.Map.Controls
             }
         }
         /// <summary>
-        /// Removes every Click handler stored under Control's private static "EventClick" key (Mono's
-        /// "ClickEvent") in the button's private Events list, so the handler added next is the only one. This relies
+        /// Removes every Click handler stored under Control's private static "EventClick" key ("ClickEvent" under Mono) in
+        /// the button's private Events list, so the handler added next is the only one. This relies
         /// on non-public WinForms members. If GetField or GetProperty finds nothing, it returns
         /// null and this method throws.
         /// </summary>
