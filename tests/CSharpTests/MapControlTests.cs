@@ -148,6 +148,21 @@ namespace CSharpTests
         }
 
         [Test]
+        public void ALabelOptionSelectsItsComboBoxItemByValue()
+        {
+            // As LayerPreferences resets a layer's label option: SelectedItem = LabelOption.None on the
+            // combo box of ListItems that LayerVisibilityControl fills.
+            ComboBox box = new ComboBox();
+            box.Items.Add(new ListItem(LabelOption.None.ToString(), "No Label"));
+            box.Items.Add(new ListItem(LabelOption.Auto.ToString(), "Auto Label"));
+            box.SelectedIndex = 1;
+
+            box.SelectedItem = LabelOption.None;
+
+            Assert.AreEqual(0, box.SelectedIndex);
+        }
+
+        [Test]
         public void AlphaNumericSorterOrdersNumbersByValue()
         {
             ArrayList names = new ArrayList { "Tract 10", "Tract 9A", "Area 2", "Tract 100", "Tract 9" };

@@ -19,5 +19,20 @@ namespace LANVARIO.Map.Entities
         {
             return _text;
         }
+
+        /// <summary>
+        /// An item equals another with its ID, or the value its ID names: the code selects a combo box item by its
+        /// value (SelectedItem = LabelOption.None).
+        /// </summary>
+        public override bool Equals(object obj)
+        {
+            ListItem item = obj as ListItem;
+            return item != null ? item.ID == ID : obj != null && obj.ToString() == ID;
+        }
+
+        public override int GetHashCode()
+        {
+            return ID == null ? 0 : ID.GetHashCode();
+        }
     }
 }
