@@ -9,6 +9,8 @@ namespace MapWiz.Helpers
     {
         protected override void OnStartup(StartupEventArgs e)
         {
+            // Services open before the base Startup handlers run; OnExit closes them.
+            MapWizServiceHost.Start();
             base.OnStartup(e);
             // The main window is created only after the base startup has run.
             MainWindow mainWindow = new MainWindow();
