@@ -852,13 +852,13 @@ namespace MapInfo.Mapping.Thematics
         }
     }
 
-    public class DotDensityTheme : ITheme
+    public class DotDensityTheme : FeatureStyleModifier, ITheme
     {
         Color dotColor;
         DotDensitySize dotSize;
         double valuePerDot;
 
-        public DotDensityTheme(Table table, string expression) { Table = table; LegendRow = new LegendRow(expression); }
+        public DotDensityTheme(Table table, string expression) : base(null) { Table = table; LegendRow = new LegendRow(expression); }
         public Table Table { get; private set; }
         public LegendRow LegendRow { get; private set; }
         public event EventHandler Changed;

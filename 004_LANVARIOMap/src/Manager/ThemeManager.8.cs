@@ -580,6 +580,7 @@ namespace LANVARIO.Map.Manager
                     return;
                 }
                 FeatureLayer layer = CreateThemeLayer(ConstantHelper.TEMPMEMDOTDENSITYLAYERNAME, areaType, dataTable, new[] { "Fld68" }, new[] { "MapData" });
+                layer.Modifiers.Clear();
                 dotDensityTheme = new DotDensityTheme(layer.Table, "MapData");
                 if (_DotDensitySettings != null)
                 {
@@ -604,6 +605,7 @@ namespace LANVARIO.Map.Manager
                     dotDensityTheme.ValuePerDot = MapControl.DefaultDotDensitySettings.MaxDots;
                 }
 
+                layer.Modifiers.Append(dotDensityTheme);
                 ApplyDotDensityThemeLayer = layer;
                 modifyDotDensityThemeDlg = new ModifyDotDensityThemeDlg(MapControl.Map.Map, dotDensityTheme, TitleStyle, SubTitleStyle, RowTextStyle);
                 if (_DotDensityFrameThemeSettings != null)
@@ -661,6 +663,10 @@ namespace LANVARIO.Map.Manager
             FeatureLayer layer = MapControl == null ? null : MapControl.Map.Map.Layers[ConstantHelper.TEMPMEMDOTDENSITYLAYERNAME] as FeatureLayer;
             if (layer != null)
             {
+                if (dotDensityTheme != null)
+                {
+                    layer.Modifiers.Remove(dotDensityTheme);
+                }
                 layer.Enabled = false;
             }
             dotDensityTheme = null;
