@@ -1,7 +1,8 @@
 // Example host of the map control (assembly LANVARIO.MapControl). The map's real host is 003's WPF window, which
 // can't run here, so this WinForms window does MainWindow's part and no more: it places the toolbar and the map,
 // hands the map the session context (from its own config file, MapHostExample.exe.config, where 003 reads the
-// host's context), loads the default map and answers the map's requests to its host with plain dialogs. It is no
+// host's context), loads the default map, offers MainWindow's menu and answers the map's requests to its host with
+// plain dialogs. It is no
 // licence source: the user it hands in holds no licences, so the premium maps stay locked.
 using System;
 using System.Collections.ObjectModel;
@@ -13,6 +14,7 @@ using System.Windows.Forms;
 using LANVARIO.Map;
 using LANVARIO.Map.Entities;
 using LANVARIO.Map.Events;
+using LANVARIO.Map.Manager;
 using WKFS.Wiz.Context;
 using static WKFS.Wiz.Logging.LogWriterInstances;
 
@@ -33,14 +35,41 @@ namespace MapHostExample
     {
         private readonly MapToolbarControl toolbar1 = new MapToolbarControl { Dock = DockStyle.Top };
         private readonly MapControl map1 = new MapControl { Dock = DockStyle.Fill };
+        private readonly MenuStrip menu = new MenuStrip();
+        private readonly ToolStripMenuItem selectedAndSurrounding, selectedOnly, legendOnMap;
+        private readonly ToolStripMenuItem activityYears = new ToolStripMenuItem("Activity Year");
         private Configuration config;
+        private string censusYear, activityYear;
 
         public MapHostForm()
         {
             Text = "Map host example";
             Size = new Size(1200, 800);
+            // MainWindow's menu: each item does what the view model's command of that name does.
+            selectedAndSurrounding = Item("Display Selected and Surrounding Area", DisplaySelectedandSurroundingArea);
+            selectedOnly = Item("Display Selected Area Only", DisplaySelectedAreaOnly);
+            legendOnMap = Item("Show Legend on Map", () => map1.ShowLegendOnMap());
+            selectedAndSurrounding.CheckOnClick = selectedOnly.CheckOnClick = legendOnMap.CheckOnClick = true;
+            selectedAndSurrounding.Checked = true;
+            menu.Items.Add(Menu("File", Item("New Map", NewMap), Item("Open Map", () => map1.OpenExistingMap()),
+                Item("Save Map As", () => map1.SaveMapAs("")), Item("Export", () => map1.Export(false, true)),
+                Item("Print", () => map1.PrintMap()), Item("Exit", Close)));
+            menu.Items.Add(Menu("Edit", Item("Select All Map Area", () => map1.SelectAllMapAreas()),
+                Item("Unselect All", () => map1.UnselectAllMapAreas()),
+                Item("Add Selection to Assessment Area", () => map1.AddSelectionToAssessmentArea()),
+                Item("Outline", () => map1.Outline(false)), Item("Clear Outline", () => map1.ClearOutline()),
+                Item("Delete All Feature Labels", () => map1.DeleteAllFeatureLabels()),
+                Item("Delete All Cosmetic Features", () => map1.DeleteAllCosmeticFeatures())));
+            ToolStripMenuItem view = Menu("View", Item("Refresh", () => map1.RefreshMap()), Item("Custom View", () => map1.CustomView()),
+                Item("View Entire Map Area", () => map1.ViewEntireMapArea()), selectedAndSurrounding, selectedOnly, legendOnMap, activityYears);
+            // As the year menu's binding: the years are read again each time.
+            view.DropDownOpening += (sender, e) => FillYearMenu();
+            menu.Items.Add(view);
+            menu.Items.Add(Menu("Tools", Item("Layer Preferences", () => map1.Preferences()), Item("Custom Coordinates", () => map1.CustomCoordinates())));
+            MainMenuStrip = menu;
             Controls.Add(map1);
             Controls.Add(toolbar1);
+            Controls.Add(menu);
             // As MainWindow's start timer does: the map is set up once the window is shown and has its handle.
             Shown += (sender, e) => InitializeMapControls();
             Activated += (sender, e) => ReDrawGrid();
@@ -66,6 +95,8 @@ namespace MapHostExample
             map1.AddToAssesmentArea += map1_AddToAssesmentArea;
             map1.BranchLocationEvent += map1_BranchLocationReport;
             map1.ShowFilterDialog += map1_ShowFilterDialog;
+            map1.DisplaySelectedArea += (sender, e) => SetDisplaySelectedAreaOnly(e.DisplaySelectedAreaOnly);
+            map1.ShowLegendOnMapChangedHandler += (sender, e) => legendOnMap.Checked = e.ShowLegendOnMap;
 
             AssignContextToMapControl();
             map1.MapDataPath = FullPath(Setting("MapDataPath"));
@@ -104,11 +135,93 @@ namespace MapHostExample
                     CensusYear = map1.DefaultCensusYear
                 };
                 map1.DefaultFilterCollection = new Collection<Filter>();
+                censusYear = Setting("CensusYear");
+                activityYear = Setting("ActivityYear");
             }
             catch (Exception ex)
             {
                 ApplicationLogWriter.LogError(ex);
                 MessageBox.Show(this, "Error assigning the context to the map.\nError: " + ex.Message);
+            }
+        }
+
+        private static ToolStripMenuItem Item(string text, Action action)
+        {
+            return new ToolStripMenuItem(text, null, (sender, e) => action());
+        }
+
+        private static ToolStripMenuItem Menu(string text, params ToolStripItem[] items)
+        {
+            ToolStripMenuItem menu = new ToolStripMenuItem(text);
+            menu.DropDownItems.AddRange(items);
+            return menu;
+        }
+
+        /// <summary>
+        /// A new map sets the display and legend toggles back to their start values.
+        /// </summary>
+        private void NewMap()
+        {
+            map1.LoadNewMap();
+            SetDisplaySelectedAreaOnly(false);
+            legendOnMap.Checked = false;
+        }
+
+        /// <summary>
+        /// The two display toggles are kept opposite.
+        /// </summary>
+        private void SetDisplaySelectedAreaOnly(bool selectedAreaOnly)
+        {
+            selectedOnly.Checked = selectedAreaOnly;
+            selectedAndSurrounding.Checked = !selectedAreaOnly;
+        }
+
+        private void DisplaySelectedandSurroundingArea()
+        {
+            SetDisplaySelectedAreaOnly(false);
+            map1.ClipRegionOnOff(false);
+            map1.DisplaySelectedChanged(false);
+        }
+
+        /// <summary>
+        /// With no selection found the view stays in selected-and-surrounding mode.
+        /// </summary>
+        private void DisplaySelectedAreaOnly()
+        {
+            map1.SetClipRegion();
+            SetDisplaySelectedAreaOnly(!map1.bNoSelectionFound);
+            map1.DisplaySelectedChanged(!map1.bNoSelectionFound);
+        }
+
+        /// <summary>
+        /// The activity years of the census year from the map's database; the current one is checked.
+        /// </summary>
+        private void FillYearMenu()
+        {
+            activityYears.DropDownItems.Clear();
+            SQLDBManager.Instance.ConnectionString = map1.DefaultConnectionString;
+            foreach (string year in SQLDBManager.Instance.GetActivityYears(censusYear))
+            {
+                string text = year ?? "";
+                activityYears.DropDownItems.Add(new ToolStripMenuItem(text, null, (sender, e) => ChangeYear(text)) { Checked = text.Equals(activityYear) });
+            }
+        }
+
+        /// <summary>
+        /// The year is kept only once the map has taken it; a failure is logged and shown.
+        /// </summary>
+        private void ChangeYear(string year)
+        {
+            try
+            {
+                map1.DefaultActivityYear = int.Parse(year);
+                map1.ActivityYearChange();
+                activityYear = year;
+            }
+            catch (Exception ex)
+            {
+                ApplicationLogWriter.LogError(ex);
+                MessageBox.Show(this, ex.Message);
             }
         }
 
