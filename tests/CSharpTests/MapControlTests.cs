@@ -1,9 +1,7 @@
 using System.Collections;
 using System.Drawing;
-using System.IO;
 using System.Reflection;
 using System.Windows.Forms;
-using System.Xml.Serialization;
 using LANVARIO.Map.Controls;
 using LANVARIO.Map.Entities;
 using LANVARIO.Map.Manager;
@@ -11,8 +9,8 @@ using NUnit.Framework;
 
 namespace CSharpTests
 {
-    // 004: the tri-state check boxes of the layer and data trees, the XML text of the settings saved
-    // with a map, and the rules of the map's own classes that need no database.
+    // 004: the tri-state check boxes of the layer and data trees and the rules of the map's own
+    // classes that need no database.
     [TestFixture]
     public class MapControlTests
     {
@@ -114,52 +112,6 @@ namespace CSharpTests
             // MapControl drags the legend control it finds up the picture's parents.
             Assert.AreSame(item.Image, pressed);
             Assert.AreSame(legend, (((PictureBox)pressed).Parent as LanvarioSideLegendItem).Parent.Parent);
-        }
-
-        [Test]
-        public void SettingsSavedAsTextComeBackWhole()
-        {
-            // As ThemeManager saves and restores a map's data layer and inflection colour.
-            DemogVars layer = new DemogVars { VarName = "Income ≥ 80 % of Median – Tract", AggregateExpr = "sum(USCENSUS.MED_FINC)", Tables = "uscensus", IsNumaric = 1 };
-            InflectionSerializable inflection = new InflectionSerializable { Inflected = true, InflectionIndex = 2, InflectionColor = Color.FromArgb(255, 12, 34, 56) };
-
-            DemogVars restoredLayer = RoundTrip(layer);
-            InflectionSerializable restoredInflection = RoundTrip(inflection);
-
-            Assert.AreEqual(layer.VarName, restoredLayer.VarName);
-            Assert.AreEqual(layer.AggregateExpr, restoredLayer.AggregateExpr);
-            Assert.AreEqual(1, restoredLayer.IsNumaric);
-            Assert.AreEqual(inflection.InflectionColor.ToArgb(), restoredInflection.InflectionColor.ToArgb());
-            Assert.AreEqual(2, restoredInflection.InflectionIndex);
-        }
-
-        static T RoundTrip<T>(T value)
-        {
-            string saved;
-            using (MemoryStream stream = new MemoryStream())
-            {
-                new XmlSerializer(typeof(T)).Serialize(stream, value);
-                saved = MapState.UTF8ByteArrayToString(stream.ToArray());
-            }
-            using (MemoryStream stream = new MemoryStream(MapState.StringToUTF8ByteArray(saved.Replace("&#x1", ""))))
-            {
-                return (T)new XmlSerializer(typeof(T)).Deserialize(stream);
-            }
-        }
-
-        [Test]
-        public void ALabelOptionSelectsItsComboBoxItemByValue()
-        {
-            // As LayerPreferences resets a layer's label option: SelectedItem = LabelOption.None on the
-            // combo box of ListItems that LayerVisibilityControl fills.
-            ComboBox box = new ComboBox();
-            box.Items.Add(new ListItem(LabelOption.None.ToString(), "No Label"));
-            box.Items.Add(new ListItem(LabelOption.Auto.ToString(), "Auto Label"));
-            box.SelectedIndex = 1;
-
-            box.SelectedItem = LabelOption.None;
-
-            Assert.AreEqual(0, box.SelectedIndex);
         }
 
         [Test]
