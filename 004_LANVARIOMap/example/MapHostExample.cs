@@ -2,8 +2,7 @@
 // can't run here, so this WinForms window does MainWindow's part and no more: it places the toolbar and the map,
 // hands the map the session context (from its own config file, MapHostExample.exe.config, where 003 reads the
 // host's context), loads the default map, offers MainWindow's menu and answers the map's requests to its host with
-// plain dialogs. It is no
-// licence source: the user it hands in holds no licences, so the premium maps stay locked.
+// plain dialogs. It is no licence source: the user it hands in holds no licences, so the premium maps stay locked.
 using System;
 using System.Collections.ObjectModel;
 using System.Configuration;
