@@ -730,11 +730,11 @@ namespace MapWiz
             {
                 DataColumn column = new DataColumn(colName, typeof(string));
                 // Values longer than MaxLength make the row assignment throw. The tract list gets
-                // 8000 characters and is trimmed to fit by GetReadableStringData. Every other
-                // column gets 255 characters and is not trimmed.
+                // 8000 characters and is trimmed to fit by GetReadableStringData. The file list
+                // has no limit. Every other column gets 255 characters and is not trimmed.
                 if (colName == "LMICensusTractswithRadius")
                 { column.MaxLength = 8000; }
-                else
+                else if (colName != "FileNameList")
                 { column.MaxLength = 255; }
                 dt.Columns.Add(column);
             }
