@@ -459,7 +459,7 @@ namespace LANVARIO.Map.Controls
 
                 DataTable dtTemp = new DataTable();
 
-                dtTemp = SQLDBManager.Instance.GetCustCoordFilterPoint(GeogDB, LabelColumn, LARfilter, GeogFilter, AssessmentFilter, LARTabAlias,GeogTabAlias,AssessmentTabAlias);
+                dtTemp = SQLDBManager.Instance.GetCustCoordFilterPoint(LarDB, LabelColumn, LARfilter, GeogFilter, AssessmentFilter, LARTabAlias,GeogTabAlias,AssessmentTabAlias);
                 ThemeManager.Instance.CreateTempPointLayer(FileName, style, dtTemp, true, true, false);
             }
             catch (Exception ex)
