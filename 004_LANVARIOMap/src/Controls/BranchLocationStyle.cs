@@ -103,15 +103,13 @@ namespace LANVARIO.Map.Controls
                     {
                         MapInfo.Styles.FontPointStyle tempStyle = (MapInfo.Styles.FontPointStyle)((MapInfo.Styles.FontPointStyle)styleSampleBitmapButtonSymbol.SymbolStyle).Clone();
                         tempStyle.PointSize = _symbolButtonStyleSizeLimit;
-                        styleSampleBitmapButtonSymbol.SymbolStyle.PointSize = tempStyle.PointSize;
-                        styleSampleBitmapButtonSymbol.SymbolStyle.ApplyStyle(tempStyle);
+                        styleSampleBitmapButtonSymbol.SymbolStyle = tempStyle;
                     }
                     else if (styleSampleBitmapButtonSymbol.SymbolStyle is MapInfo.Styles.BitmapPointStyle)
                     {
                         MapInfo.Styles.BitmapPointStyle tempStyle = (MapInfo.Styles.BitmapPointStyle)((MapInfo.Styles.BitmapPointStyle)styleSampleBitmapButtonSymbol.SymbolStyle).Clone();
                         tempStyle.PointSize = _symbolButtonStyleSizeLimit;
-                        styleSampleBitmapButtonSymbol.SymbolStyle.PointSize = tempStyle.PointSize;
-                        styleSampleBitmapButtonSymbol.SymbolStyle.ApplyStyle(tempStyle);
+                        styleSampleBitmapButtonSymbol.SymbolStyle = tempStyle;
                     }
                 }
             }
