@@ -1055,7 +1055,7 @@ namespace LANVARIO.Map.Controls
                 //get Unslection top200 ids also so that branch on unselect deposit item should be included
                 foreach (DataRow dr in _finalTableFromPrevWindow.Rows)
                 {
-                    if (!(newBranchInstituteIds.Contains(dr["Id"].ToString() + ",")))
+                    if (!(("," + newBranchInstituteIds).Contains("," + dr["Id"].ToString() + ",")))
                         newBranchInstituteIds = newBranchInstituteIds + dr["Id"].ToString() + ",";
                 }
 
