@@ -1817,7 +1817,7 @@ namespace LANVARIO.Map.Controls
             else
             {
                 MessageBox.Show("Please select a layer from Available Data layers:");
-                DialogResult = DialogResult.OK;
+                DialogResult = DialogResult.None;
                 
             }
         }
