@@ -248,9 +248,9 @@ namespace LANVARIO.Map.Controls
                     {
                         if (DialogResult.OK == MessageBox.Show("Are you sure you wish to delete selected file?", "Delete Confirmation", MessageBoxButtons.OKCancel))
                         {
-                            // The layer name is built from column 0 of the cached table, the same
-                            // column DeleteTempLayerFromDB matches against.
-                            CustferenceZoneId = (_dtCoordinateFileList.Rows[listBoxFile.SelectedNode.Index][0]).ToString();
+                            // The node text is column 0 of the cached table, the same column
+                            // DeleteTempLayerFromDB matches against.
+                            CustferenceZoneId = listBoxFile.SelectedNode.Text;
                             string strFileNameWithPath = "CustCoordLayer_" + CustferenceZoneId;
 
                             // The database delete has to come before PopulateCoordinateFile.
@@ -263,7 +263,7 @@ namespace LANVARIO.Map.Controls
                             listBoxFile.Invalidate();
 
                             // Delete Temp Layer 
-                            DeleteTempPointLayer(strFileNameWithPath);
+                            DeleteTempPointLayer("CustCoordLayer_" + AddCustomCoordinateFile.RemoveSpecialCharacters(CustferenceZoneId.TrimEnd()));
                         }
                     }
                 }
@@ -547,8 +547,11 @@ namespace LANVARIO.Map.Controls
                         featLayer.Modifiers.Clear();
                         featLayer.Modifiers.Append(styleModifier);
                     }
-                    dtSettings.Clear();
-                    dtSettings.Dispose();
+                    if (dtSettings != null)
+                    {
+                        dtSettings.Clear();
+                        dtSettings.Dispose();
+                    }
                 }
             }
             catch (Exception ex)
