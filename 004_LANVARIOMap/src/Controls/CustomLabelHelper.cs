@@ -306,10 +306,10 @@ namespace LANVARIO.Map.Controls
                 TreeControl.Update();
                 TreeControl.Refresh();
             }
-            // Needs at least one root node. After a root load with an empty parentId, the last
+            // With no root node there is nothing to check. After a root load with an empty parentId, the last
             // node is the synthetic "Current File" entry; when it is expanded, the form adds its
             // own current-file nodes.
-            if (TreeControl.Nodes[TreeControl.Nodes.Count - 1].IsExpanded)
+            if (TreeControl.Nodes.Count > 0 && TreeControl.Nodes[TreeControl.Nodes.Count - 1].IsExpanded)
             {
                 ThemeManager.Instance.MapControl.MapConfigForm.CurrentFileAddNewNode(); 
                 ThemeManager.Instance.MapControl.MapConfigForm.CurrentFileAddNewNodeInDataLabelLayers();
@@ -982,7 +982,7 @@ namespace LANVARIO.Map.Controls
 
                 if (textEffectBold)
                 {
-                    fontstyle.FontWeight = FontWeight.Normal;
+                    fontstyle.FontWeight = FontWeight.Bold;
                 }
 
                 if (textEffectUnderline)
@@ -2122,7 +2122,7 @@ namespace LANVARIO.Map.Controls
                         {
                             for (int y = 0; y < layer.Sources.Count; y++)
                             {
-                                if (!(this.MapControl.Map.Map.Layers[layer.Sources[0].Alias] as FeatureLayer).Enabled)
+                                if (this.MapControl.Map.Map.Layers[layer.Sources[y].Alias] is FeatureLayer && !(this.MapControl.Map.Map.Layers[layer.Sources[y].Alias] as FeatureLayer).Enabled)
                                 {
                                     layer.Sources[y].DefaultLabelProperties.Visibility.Enabled = false;
                                     layer.Sources[y].Modifiers.Clear();
@@ -2481,7 +2481,8 @@ namespace LANVARIO.Map.Controls
                         {
                             demogVars.ParentID = dtDemogVar.Rows[0]["ParentID"].ToString();
                         }
-                        dtDemogVar.Clear();
+                        if (dtDemogVar != null)
+                            dtDemogVar.Clear();
                         SeletedDataLabel.Add(key, demogVars);
 
                         switch (key)
