@@ -80,6 +80,7 @@ namespace LANVARIO.Map.Controls
                 if (p.X < ResizableBorderWidth)
                 {
                     ResizeEW = -1;
+                    ResizeNS = 0;
                     Cursor = System.Windows.Forms.Cursors.SizeWE;
                     if (p.Y < ResizableBorderWidth)
                   {
@@ -95,6 +96,7 @@ namespace LANVARIO.Map.Controls
                 else if (p.X > Width - ResizableBorderWidth)
                 {
                     ResizeEW = 1;
+                    ResizeNS = 0;
                     Cursor = System.Windows.Forms.Cursors.SizeWE;
                     if (p.Y < ResizableBorderWidth)
                     {
