@@ -222,7 +222,7 @@ namespace LANVARIO.Map.Controls
         {
             try
             {
-                string[] color = ThemeManager.Instance.MapControl.DefaultGridBorderStyle.LineColor.Split(',');
+                string[] color = new string[3];
                 // The label flag is written before the style, so it persists even if the style
                 // part throws below.
                 ThemeManager.Instance.MapControl.IsGridPanelNumbersVisibile = checkBox1.Checked;
