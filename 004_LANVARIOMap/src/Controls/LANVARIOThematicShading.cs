@@ -662,9 +662,8 @@ namespace LANVARIO.Map.Controls
             {
                 // Reverses the field in place, undoing the reversal made on load, so FillColor1
                 // receives the colour of the Low Range row and FillColor4 the colour of the High
-                // Range row. The array stays reversed afterwards and no longer matches the
-                // buttons, so a second call without reloading writes the four bands in the
-                // opposite order.
+                // Range row. The array is reversed back once the values are written, so it
+                // keeps matching the buttons.
                 Array.Reverse(_defaultThemeColor);
 
                 // The split of FillColor1 serves only as a three-slot buffer that is overwritten
@@ -711,6 +710,7 @@ namespace LANVARIO.Map.Controls
                     if (items.Key == 4)
                         _mapControl.DefaultRangeThemeColourList.FillColorOther = items.Value;
                 }
+                Array.Reverse(_defaultThemeColor);
             }
 
             // for ThemeType Overlay / Thematic Overlay shading
@@ -719,8 +719,8 @@ namespace LANVARIO.Map.Controls
                 Dictionary<int, int> OverlayPatternNumber = new Dictionary<int, int>();
 
                 // Reverses the interiors in place to undo the load-time reversal, so FillStyle1
-                // and FillColor1 take the Low Range row. A second call without reloading swaps the
-                // order again.
+                // and FillColor1 take the Low Range row. They are reversed back once the values
+                // are written.
                 Array.Reverse(_overlayInteriorStyle);
 
                 // Same three-slot buffer as in the range case. FillColor1 must hold at least two
@@ -790,6 +790,7 @@ namespace LANVARIO.Map.Controls
                     if (items.Key == 4)
                         _mapControl.DefaultOverlayThemeFillStyleList.FillStyleOther = items.Value;
                 }
+                Array.Reverse(_overlayInteriorStyle);
             }
         }
 
