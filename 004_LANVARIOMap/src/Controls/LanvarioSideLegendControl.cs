@@ -31,7 +31,7 @@ namespace LANVARIO.Map.Controls
         /// <summary>  
         /// Returns count of legend items  
         /// </summary>  
-        public int Count => _itemCount;
+        public int Count => tableLayoutPanel1.Controls.Count;
         public List<LegendFrame> legendframe = new List<LegendFrame>();
 
         /// <summary>  
