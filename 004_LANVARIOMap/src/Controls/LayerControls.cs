@@ -32,7 +32,7 @@ namespace LANVARIO.Map.Controls
         FeatureLayer NewlayerOnClone;
         /// <summary>
         /// Working copy of the live map. Up and Down reorder only this copy, and OK moves live
-        /// layers to match it. It is re-taken on load and after every add or remove.
+        /// layers to match it. It is re-taken on load and after every add, keeping earlier moves.
         /// </summary>
         MapInfo.Mapping.Map CloneMap;
         #endregion
@@ -98,9 +98,9 @@ namespace LANVARIO.Map.Controls
                 int index = 0;
                 int index1 = 0;
 
-                // The comparison is case-sensitive, so a name ending in lower-case ".tab" takes
-                // the else branch.
-                if (openFileDialogNT.FileName.EndsWith(".TAB"))
+                // The comparison ignores case, so a name ending in lower-case ".tab" is accepted
+                // as well.
+                if (openFileDialogNT.FileName.EndsWith(".TAB", StringComparison.OrdinalIgnoreCase))
                 {
                     #region Open TAB Layer 
                     // load a base table to the catalog
@@ -132,7 +132,18 @@ namespace LANVARIO.Map.Controls
 
                     // Re-cloned after the insert so the clone holds the new layer under its alias,
                     // which the OK reorder relies on.
+                    MapInfo.Mapping.Map previousClone = CloneMap;
                     CloneMap = (MapInfo.Mapping.Map)MapControl.Map.Map.Clone();
+                    // Carry over any Up and Down moves already made on the previous clone.
+                    if (previousClone != null)
+                    {
+                        for (int i = 0; i < previousClone.Layers.Count; i++)
+                        {
+                            int cur = CloneMap.Layers.IndexOf(CloneMap.Layers[previousClone.Layers[i].Alias]);
+                            if (cur > -1 && cur != i)
+                                CloneMap.Layers.Move(cur, i);
+                        }
+                    }
                     index = 0;
 
                     // Add throws ArgumentException if this alias is already a key. The handler in
@@ -201,9 +212,10 @@ namespace LANVARIO.Map.Controls
                         MessageBox.Show(lstbxLayerList.SelectedItem.ToString() + " is a core map layer and can't be removed.", "Warning");
                     }
 
-                    // The live map still holds the removed layer at this point, so the new clone
-                    // does too.
-                    CloneMap = (MapInfo.Mapping.Map)MapControl.Map.Map.Clone();
+                    // The live map still holds the removed layer at this point, so the clone keeps
+                    // it too and is only taken here when none exists yet.
+                    if (CloneMap == null)
+                        CloneMap = (MapInfo.Mapping.Map)MapControl.Map.Map.Clone();
 
                     lstbxLayerList.Refresh();
                     lstbxLayerList_SelectedIndexChanged(sender, e);
@@ -249,21 +261,10 @@ namespace LANVARIO.Map.Controls
                         }
                     }
                 } while (isCompleted);
-
-                // The keys are copied to an array first because the loop writes back into the same
-                // collection it reads from.
-                Array.ForEach<string>(ThemeManager.Instance.layerIndexOnMap.Keys.ToArray(), key =>
-                {
-
-                    int layerNameIndex = MapControl.Map.Map.Layers.IndexOf(MapControl.Map.Map.Layers[key]);
-                    // Keys whose layer is no longer in the map keep their previous index.
-                    if (layerNameIndex > -1)
-                        ThemeManager.Instance.layerIndexOnMap[key] = layerNameIndex;
-                });
                 #endregion
                 #region Removing Layer
-                // Removals run after the reorder and after layerIndexOnMap is updated, so those
-                // indexes were taken while the removed layers were still in the map.
+                // Removals run after the reorder and before layerIndexOnMap is updated, so those
+                // indexes are taken once the removed layers are gone from the map.
                 if (RemoveLayers_LookupTable.Count > 0)
                 {
                     foreach (string value in RemoveLayers_LookupTable.Values)
@@ -293,6 +294,17 @@ namespace LANVARIO.Map.Controls
                     }
                 }
                 #endregion
+
+                // The keys are copied to an array first because the loop writes back into the same
+                // collection it reads from.
+                Array.ForEach<string>(ThemeManager.Instance.layerIndexOnMap.Keys.ToArray(), key =>
+                {
+
+                    int layerNameIndex = MapControl.Map.Map.Layers.IndexOf(MapControl.Map.Map.Layers[key]);
+                    // Keys whose layer is no longer in the map keep their previous index.
+                    if (layerNameIndex > -1)
+                        ThemeManager.Instance.layerIndexOnMap[key] = layerNameIndex;
+                });
                 foreach (IMapLayer currentLayer in MapControl.Map.Map.Layers)
                 {
                     // Layers added this session were inserted disabled, and this is the only place
@@ -314,6 +326,8 @@ namespace LANVARIO.Map.Controls
             }
             catch (Exception ex)
             {
+                ShowControls();
+                DialogResult = DialogResult.None;
                 ExceptionPolicy.HandleException(ex, "ExceptionPolicy");
             }
         }
