@@ -143,9 +143,7 @@ namespace LANVARIO.Map.Controls
 		{
 			try
 			{
-				LoadLayerList();
-				// LoadLayerList has already run and opened the first panel at this point, before
-				// _mapConfigFileManager and the XML documents exist.
+				// LoadLayerList runs last, once _mapConfigFileManager and the XML documents exist.
 				_mapConfigFileManager = new MapConfigFileManager(_mapControl);
 				_defaultDoc = new XmlDocument();
 				_defaultDoc.Load(Path.Combine(_mapControl.MapAppPath, "mapconfig.xml"));
@@ -156,6 +154,7 @@ namespace LANVARIO.Map.Controls
 				{
 					_doc = _defaultDoc;
 				}
+				LoadLayerList();
 			}
 			catch (Exception exception)
 			{
@@ -830,7 +829,7 @@ namespace LANVARIO.Map.Controls
 					else
 					{
 						SetProgressBarValue(50);
-						if (text != "User Defined Features" && _layerVisibilityControl != null)
+						if (text != "User Defined Features" && text != "Grid Atlas Maps" && text != "Time Interval Maps" && text != "Custom Coordinates" && _layerVisibilityControl != null)
 						{
 							_applyPreference = LayerApplyPrefrence.Default;
 						}
@@ -1183,9 +1182,12 @@ namespace LANVARIO.Map.Controls
 						{
 							(array2[0] as ComboBox).SelectedIndex = 0;
 						}
-						// This expects the stored row to carry a style override.
-						featureOverrideStyleModifier = (FeatureOverrideStyleModifier)savedMapLayer.StyleOverride.GetFeatureOverrideStyleModifier();
-						_layerVisibilityControl.LayerStyle = featureOverrideStyleModifier.Style;
+						// A stored style override is applied when the row carries one.
+						if (savedMapLayer.StyleOverride != null)
+						{
+							featureOverrideStyleModifier = (FeatureOverrideStyleModifier)savedMapLayer.StyleOverride.GetFeatureOverrideStyleModifier();
+							_layerVisibilityControl.LayerStyle = featureOverrideStyleModifier.Style;
+						}
 						if (_labelOptionControls.Length != 0)
 						{
 							if (savedMapLayer.LabelSource != null)
