@@ -208,6 +208,7 @@ namespace LANVARIO.Map.Controls
       get { return GetLabelOptionList(); }
       set
         {
+        _labelOption = value;
         SetLabelOptionList(_labelOption);
         }
       }
