@@ -100,6 +100,7 @@ namespace LANVARIO.Map.Controls
                     _updatedCoordinateFileName = strFileName;
                     _updatedCoordinateStyle = StyleString;
                     Application.DoEvents(); // to avoid  collection was modified -- exception in the subsequent code.
+                    this.DialogResult = DialogResult.OK;
                     this.Close();
                 }
                 else
@@ -110,11 +111,7 @@ namespace LANVARIO.Map.Controls
             catch (Exception theEx)
             {
                 ExceptionPolicy.HandleException(theEx, "ExceptionPolicy");
-            }
-            finally
-            {
                 this.Close();
-                this.DialogResult = DialogResult.OK;
             }
         }
 
@@ -139,7 +136,6 @@ namespace LANVARIO.Map.Controls
 
         private void ModifyCustomCoordinateFile_FormClosing(object sender, FormClosingEventArgs e)
         {
-            this.DialogResult = DialogResult.OK;
         }
 
         private void txtFileName_KeyPress(object sender, KeyPressEventArgs e)
@@ -239,8 +235,7 @@ namespace LANVARIO.Map.Controls
         }
         /// <summary>
         /// Keeps the preview inside the 40x35 button: a symbol above 24 points, say 36, is drawn at
-        /// 24. The vector case assigns a resized clone. The font and bitmap cases write the size
-        /// onto the style the button currently holds.
+        /// 24. The vector case assigns a resized clone. The font and bitmap cases do the same.
         /// </summary>
         private void LimitSampleSymbolSize()
         {
@@ -256,15 +251,13 @@ namespace LANVARIO.Map.Controls
                 {
                     MapInfo.Styles.FontPointStyle fp = (MapInfo.Styles.FontPointStyle)styleSampleBitmapButtonSymbol.SymbolStyle.Clone();
                     fp.PointSize = _symbolButtonStyleSizeLimit;
-                    styleSampleBitmapButtonSymbol.SymbolStyle.PointSize = fp.PointSize;
-                    styleSampleBitmapButtonSymbol.SymbolStyle.ApplyStyle(fp);
+                    styleSampleBitmapButtonSymbol.SymbolStyle = fp;
                 }
                 else if (styleSampleBitmapButtonSymbol.SymbolStyle is MapInfo.Styles.BitmapPointStyle)
                 {
                     MapInfo.Styles.BitmapPointStyle bp = (MapInfo.Styles.BitmapPointStyle)styleSampleBitmapButtonSymbol.SymbolStyle.Clone();
                     bp.PointSize = _symbolButtonStyleSizeLimit;
-                    styleSampleBitmapButtonSymbol.SymbolStyle.PointSize = bp.PointSize;
-                    styleSampleBitmapButtonSymbol.SymbolStyle.ApplyStyle(bp);
+                    styleSampleBitmapButtonSymbol.SymbolStyle = bp;
                 }
             }
         }
