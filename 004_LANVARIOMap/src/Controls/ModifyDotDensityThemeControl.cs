@@ -60,10 +60,10 @@ namespace LANVARIO.Map.Controls
             _bInitialized = false;
 
             double valuePerDot = _themeDotDensity.ValuePerDot;
-            // "N" formats with group separators and two decimals in the current culture, e.g.
-            // 1234.5 shows as "1,234.50"; the Validated handler parses it back with the same
+            // "R" formats the value in full in the current culture, e.g. 1234.5 shows as
+            // "1234.5", so the Validated handler parses back the same value with the same
             // culture.
-            numericTextBoxUnits.Text = valuePerDot.ToString("N");
+            numericTextBoxUnits.Text = valuePerDot.ToString("R");
 
             // Small is the default; Large is checked only when the theme says so, so any other
             // size shows as Small.
