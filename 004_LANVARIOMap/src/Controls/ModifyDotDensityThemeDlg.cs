@@ -132,7 +132,8 @@ namespace LANVARIO.Map.Controls
             else
                 _showLegendTab = true;
             // Changes to the frame and to the working theme both repaint the preview.
-            _frame.Changed += new LegendFrameChangedEventHandler(LegendPreview_LegendFrameChanged);
+            if (_frame != null)
+                _frame.Changed += new LegendFrameChangedEventHandler(LegendPreview_LegendFrameChanged);
             _theme.Changed += new EventHandler(RangeTheme_Changed);
             Setup();
 
@@ -283,7 +284,7 @@ namespace LANVARIO.Map.Controls
                 }
             }
 
-            maxValueDot = Convert.ToDecimal(MaxValue);
+            maxValueDot = Double.IsNaN(MaxValue) ? 0 : Convert.ToDecimal(MaxValue);
             // The two-decimal result is the text later written into the units box.
             return System.Math.Round(ValuePerDot, 2);
         }
