@@ -53,10 +53,13 @@ namespace LANVARIO.Map.Controls
                 numericTextBoxDiameter.Text = ThemeManager.Instance.DefaultPieChartChangeSettings.Diameter.ToString();
                 EnableMaxValue();
                 _defaultPieThemeColor = new Color[6];
-                // The array created above is replaced by the settings' own array. From here on,
-                // colour picks written through _defaultPieThemeColor change
-                // DefaultPieChartChangeSettings.DefaultColor immediately, before OK is pressed.
+                // The array created above is replaced by a copy of the settings' own array, so
+                // colour picks reach DefaultPieChartChangeSettings.DefaultColor only when OK is pressed.
                 _defaultPieThemeColor = ThemeManager.Instance.DefaultPieChartChangeSettings.DefaultColor;
+                if (_defaultPieThemeColor != null)
+                {
+                    _defaultPieThemeColor = (Color[])_defaultPieThemeColor.Clone();
+                }
                 if (ThemeManager.Instance.PieColumnsInformation.Count > 0)
                 {
                     string[] dataDef = ThemeManager.Instance.GetPieCoulmn(true);
@@ -101,7 +104,10 @@ namespace LANVARIO.Map.Controls
                 if (item != null)
                 {
                     RemoveClickEvent(item);
-                    item.Click +=new EventHandler(Item_Click);                                       
+                    if (indexnumber < 6)
+                    {
+                        item.Click +=new EventHandler(Item_Click);
+                    }
                     this.tableLayoutPanel1.Controls.Clear();
                     this.tableLayoutPanel1.Controls.Add(item, 0, 0);
                 }
@@ -163,8 +169,8 @@ namespace LANVARIO.Map.Controls
                 SimpleLineStyle slStyle = new SimpleLineStyle();
                 siAreaStyle.ForeColor = siStyle.ForeColor;
                 siAreaStyle.Pattern = 2;
-                // This writes into the array shared with the stored defaults, so SavePieSettings
-                // persists it.
+                // This writes into the dialog's copy of the colours, which SavePieSettings stores
+                // as the defaults.
                 _defaultPieThemeColor[index] = siStyle.ForeColor;
                 areaStyle = new AreaStyle(slStyle, siAreaStyle);
                 button.AreaStyle = areaStyle;
@@ -247,8 +253,9 @@ namespace LANVARIO.Map.Controls
             }
         }
         /// <summary>
-        /// Digits and control keys are always allowed, and '.' only while the text has none. At
-        /// most two digits may follow '.': with "1.25", the substring ".25" has length 3, so
+        /// Digits and control keys are always allowed, and the culture's decimal separator only
+        /// while the text has none. At most two digits may follow the separator: with "1.25", the
+        /// substring ".25" has length 3, so
         /// another digit is refused. The checks look at the whole text, not at the caret position.
         /// </summary>
         private void NumericTextBoxDiameter_KeyPress(object sender, KeyPressEventArgs e)
@@ -257,10 +264,10 @@ namespace LANVARIO.Map.Controls
             string keyInput = System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator;
             string inputValue = e.KeyChar.ToString();
 
-            // Check whether the input key is digit or Control (such as Backspace key) or '.' otherwise this event is handled
-            // if control key is pressed on number of times the '.' is present only one time
+            // Check whether the input key is digit or Control (such as Backspace key) or the decimal separator otherwise this event is handled
+            // if control key is pressed on number of times the decimal separator is present only one time
 
-            if (numericTextBoxDiameter.Text.Contains('.'))
+            if (numericTextBoxDiameter.Text.Contains(keyInput))
             {
                 if (!char.IsControl(e.KeyChar)
                && !char.IsDigit(e.KeyChar)
@@ -273,7 +280,7 @@ namespace LANVARIO.Map.Controls
             {
                 if (!char.IsControl(e.KeyChar)
                 && !char.IsDigit(e.KeyChar)
-                && e.KeyChar != '.'
+                && inputValue != keyInput
                 )
                 {
                     e.Handled = true;
@@ -283,10 +290,10 @@ namespace LANVARIO.Map.Controls
 
             if (char.IsDigit(e.KeyChar))
             {
-                var data = numericTextBoxDiameter.Text.IndexOf('.');
+                var data = numericTextBoxDiameter.Text.IndexOf(keyInput, StringComparison.Ordinal);
                 if (data > -1)
                 {
-                    var d1 = numericTextBoxDiameter.Text.Substring(numericTextBoxDiameter.Text.IndexOf('.'));
+                    var d1 = numericTextBoxDiameter.Text.Substring(data);
                     if (d1.Length >= 3)
                     {
                         e.Handled = true;
