@@ -192,13 +192,13 @@ namespace LANVARIO.Map.Controls
                                     ThemeManager.Instance.MapControl.Map.Map.Layers.Remove(lyrBranchLocation);
 
                                     // Label layers named "Labels" lose this branch layer's label
-                                    // source. _layerManager is assigned only in DrawCircle.
+                                    // source.
                                     foreach (LabelLayer lblLyr in ThemeManager.Instance.MapControl.Map.Map.Layers.GetMapLayerEnumerator(new FilterByLayerType(LayerType.Label)))
                                     {
                                         if (lblLyr != null)
                                             if (lblLyr.Name == "Labels")
                                             {
-                                                LabelSource lblSource = _layerManager.GetLabelSource(lyrBranchLocation);
+                                                LabelSource lblSource = _lyrManager.GetLabelSource(lyrBranchLocation);
                                                 if (lblSource != null)
                                                 {
                                                     lblSource.DefaultLabelProperties.Visibility.Enabled = false;
