@@ -835,7 +835,7 @@ namespace LANVARIO.Map.Controls
                 }
                 else
                 {
-                    customMemTabel = existingloc.Table;
+                    customMemTabel = featureLayer;
                 }
 
                 CompositeStyle compStyle = null;
@@ -908,7 +908,7 @@ namespace LANVARIO.Map.Controls
                 {
                     if (activeLayer != null && activeLayer.Name == "Labels")
                     {
-                        MapInfo.Mapping.LabelSource l = new MapInfo.Mapping.LabelSource(customMemTabel, customMemTabel.Alias, customMemTabel.Alias);
+                        MapInfo.Mapping.LabelSource l = new MapInfo.Mapping.LabelSource(customMemTabel, customCALayerName, customCALayerName);
 
                         // This drops any earlier label source with the same alias before inserting
                         // the new one, so repeated slider moves do not stack duplicate sources.
