@@ -380,13 +380,11 @@ namespace LANVARIO.Map.Controls
                 UserDefinedSettings selectedDemoVars = Node.Tag as UserDefinedSettings;
                 if (selectedDemoVars != null)
                 {
-                    if ((selectedDemoVars.HasChild == null) || ((selectedDemoVars.HasChild == "0" && Node.CheckState == CheckState.Checked && Node.Nodes.Count == 0)))
+                    if ((selectedDemoVars.HasChild == null) || ((selectedDemoVars.HasChild == "0" && Node.Nodes.Count == 0)))
                     {
 
-                        // This matches on Text or on FullPath. When called from ButttonRightOne it
-                        // gets only the last path segment, so any listed leaf with that text
-                        // matches.
-                        if (Node.Text.Equals(removeValue) || Node.FullPath.Equals(removeValue))
+                        // This matches on FullPath, which is the key of each list entry.
+                        if (Node.FullPath.Equals(removeValue))
                         {
                             Node.Checked = false;
                             SelectedAssessmentAreaForPrint.Remove(selectedDemoVars);
@@ -401,11 +399,11 @@ namespace LANVARIO.Map.Controls
                     {
                         Array.ForEach(Node.Nodes.OfType<TriStateTreeNode>().ToArray(), node =>
                         {
-                            // Checked leaf children are matched by Text alone. All other children
+                            // Checked leaf children are matched by FullPath alone. All other children
                             // go back through the full check.
                             if (node.Nodes.Count == 0 && node.CheckState == CheckState.Checked)
                             {
-                                if ((node.CheckState == CheckState.Checked) && node.Text.Equals(removeValue))
+                                if ((node.CheckState == CheckState.Checked) && node.FullPath.Equals(removeValue))
                                 {
                                     node.Checked = false;
                                     SelectedAssessmentAreaForPrint.Remove(node.Tag as UserDefinedSettings);
@@ -440,10 +438,7 @@ namespace LANVARIO.Map.Controls
             {
                 Array.ForEach(treeViewAvailableDataLayers.Nodes.OfType<TriStateTreeNode>().ToArray(), node =>
                 {
-                    // TreeNode.FullPath joins node texts with the tree's PathSeparator, which
-                    // defaults to a backslash. So the last segment is the picked node's Text.
-                    string[] parent = seletedItem.ToString().Split('\\');
-                    RemoveToListView(node, parent[parent.Length - 1]);
+                    RemoveToListView(node, seletedItem.ToString());
                 });
                 treeViewAvailableDataLayers.Refresh();
                 // This is called directly because removing an item through code may not raise
