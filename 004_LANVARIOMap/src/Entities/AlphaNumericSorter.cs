@@ -61,9 +61,9 @@ namespace LANVARIO.Map.Entities
                 // "10".
                 if (Char.IsDigit(numX[0]) && Char.IsDigit(numY[0]))
                 {
-                    string iX = new string(numX);
-                    string iY = new string(numY);
-                    int resx = int.Parse(iX).CompareTo(int.Parse(iY));
+                    string iX = new string(numX, 0, nX).TrimStart('0');
+                    string iY = new string(numY, 0, nY).TrimStart('0');
+                    int resx = iX.Length != iY.Length ? iX.Length.CompareTo(iY.Length) : String.CompareOrdinal(iX, iY);
                     if (resx != 0)
                         return resx;
                 }
