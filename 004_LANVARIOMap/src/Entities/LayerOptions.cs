@@ -46,7 +46,7 @@ namespace LANVARIO.Map.Entities
         public LayerOptions Copy()
         {
             LayerOptions copy = (LayerOptions)this.MemberwiseClone();
-            copy.LayerStyle = (Style)this.LayerStyle.Clone();
+            copy.LayerStyle = this.LayerStyle == null ? null : (Style)this.LayerStyle.Clone();
 
             return copy;
         }
