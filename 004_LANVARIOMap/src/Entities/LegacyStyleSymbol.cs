@@ -87,10 +87,10 @@ namespace LANVARIO.Map.Entities
 			{
 				BitmapPointStyle bpStyle = symStyle as BitmapPointStyle;
 				this.SymbolBitmapName = bpStyle.Name;
-				// IsApplyAll counts toward both flags, so it sets override color and transparent
-				// together.
+				// IsApplyAll counts toward both flags, so it sets override color and clears
+				// transparent together.
 				this.SymbolBitmapOverrideColor = (bpStyle.ApplyColor || bpStyle.IsApplyAll);
-				this.SymbolBitmapTransparent = (bpStyle.ShowWhiteBackground || bpStyle.IsApplyAll);
+				this.SymbolBitmapTransparent = !(bpStyle.ShowWhiteBackground || bpStyle.IsApplyAll);
 				this.SymbolBitmapColor = bpStyle.Color.ConvertARGBToWin32();
 				// The point size is truncated to an int, so 10.8 is stored as 10.
 				this.SymbolBitmapSize = (int)bpStyle.PointSize;
