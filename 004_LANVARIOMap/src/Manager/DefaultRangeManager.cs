@@ -42,10 +42,10 @@ namespace LANVARIO.Map.Manager
             else if (varType == SpecialVarType.IncomeCategory)
             {
                 this.RangeLabels = new string[] { "Low", "Moderate", "Middle", "Upper" };
-                // Income category values are the codes 1 to 4, so each bin's minimum equals its
-                // maximum.
+                // Income category values are the codes 1 to 4, so each bin holds exactly one code
+                // below its exclusive maximum.
                 this.RangeMins = new double[] { 1, 2, 3, 4 };
-                this.RangeMaxes = new double[] { 1, 2, 3, 4 };
+                this.RangeMaxes = new double[] { 2, 3, 4, 5 };
             }
             else
             {
