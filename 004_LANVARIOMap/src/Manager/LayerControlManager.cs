@@ -709,7 +709,7 @@ namespace LANVARIO.Map.Manager
                             }
                             else
                             {
-                                udfNode.Checked = false;
+                                udfNode = null;
                             }
                         }
 
