@@ -977,15 +977,15 @@ namespace LANVARIO.Map.Manager {
                                     if (a == ThemeManager.Instance.maxNoOfIndividualCountInBMW) {
                                         break;
                                     }
-                                    if (ThemeManager.Instance.BranchMappingTheme.Bins[i].Value.ToString().Length > 0) {
-                                        customLegendRows = new CustomLegendFrameRow(new CompositeStyle(ThemeManager.Instance.BranchMappingTheme.Bins[i].Style.AreaStyle), "");
+                                    if (ThemeManager.Instance.BranchMappingTheme.Bins[a].Value.ToString().Length > 0) {
+                                        customLegendRows = new CustomLegendFrameRow(new CompositeStyle(ThemeManager.Instance.BranchMappingTheme.Bins[a].Style.AreaStyle), "");
                                         if (!binTypeValues) {
-                                            customLegendRows.Text = ThemeManager.Instance.BranchMappingTheme.Bins[i].Value.ToString().TrimEnd(Array.Empty<char>());
+                                            customLegendRows.Text = ThemeManager.Instance.BranchMappingTheme.Bins[a].Value.ToString().TrimEnd(Array.Empty<char>());
                                         }
                                         else {
                                             if (ThemeManager.Instance.branchBankType != null && ThemeManager.Instance.branchBankType.Count > 0) {
                                                 foreach (BranchColumnByValue branchcolitem in ThemeManager.Instance.branchBankType) {
-                                                    if (Convert.ToInt16(ThemeManager.Instance.BranchMappingTheme.Bins[i].Value.ToString().TrimEnd(Array.Empty<char>())) == branchcolitem.DISPLAY) {
+                                                    if (Convert.ToInt16(ThemeManager.Instance.BranchMappingTheme.Bins[a].Value.ToString().TrimEnd(Array.Empty<char>())) == branchcolitem.DISPLAY) {
                                                         customLegendRows.Text = branchcolitem.VALUE;
                                                         break;
                                                     }
@@ -993,7 +993,7 @@ namespace LANVARIO.Map.Manager {
                                             }
                                         }
                                         CustomlLegendmar.Add(customLegendRows);
-                                        i++;
+                                        i = a + 1;
                                     }
                                 }
                             }
@@ -1250,15 +1250,15 @@ namespace LANVARIO.Map.Manager {
                                     if (a == ThemeManager.Instance.maxNoOfIndividualCountInBMW) {
                                         break;
                                     }
-                                    if (ThemeManager.Instance.BranchMappingTheme.Bins[i].Value.ToString().Length > 0) {
-                                        customLegendRows = new CustomLegendFrameRow(new CompositeStyle(ThemeManager.Instance.BranchMappingTheme.Bins[i].Style.AreaStyle), "");
+                                    if (ThemeManager.Instance.BranchMappingTheme.Bins[a].Value.ToString().Length > 0) {
+                                        customLegendRows = new CustomLegendFrameRow(new CompositeStyle(ThemeManager.Instance.BranchMappingTheme.Bins[a].Style.AreaStyle), "");
                                         if (!binTypeValues) {
-                                            customLegendRows.Text = ThemeManager.Instance.BranchMappingTheme.Bins[i].Value.ToString().TrimEnd(Array.Empty<char>());
+                                            customLegendRows.Text = ThemeManager.Instance.BranchMappingTheme.Bins[a].Value.ToString().TrimEnd(Array.Empty<char>());
                                         }
                                         else {
                                             if (ThemeManager.Instance.branchBankType != null && ThemeManager.Instance.branchBankType.Count > 0) {
                                                 foreach (BranchColumnByValue branchcolitem in ThemeManager.Instance.branchBankType) {
-                                                    if (Convert.ToInt16(ThemeManager.Instance.BranchMappingTheme.Bins[i].Value.ToString().TrimEnd(Array.Empty<char>())) == branchcolitem.DISPLAY) {
+                                                    if (Convert.ToInt16(ThemeManager.Instance.BranchMappingTheme.Bins[a].Value.ToString().TrimEnd(Array.Empty<char>())) == branchcolitem.DISPLAY) {
                                                         customLegendRows.Text = branchcolitem.VALUE;
                                                         break;
                                                     }
@@ -1266,7 +1266,7 @@ namespace LANVARIO.Map.Manager {
                                             }
                                         }
                                         CustomlLegendmar.Add(customLegendRows);
-                                        i++;
+                                        i = a + 1;
                                     }
                                 }
                             }
