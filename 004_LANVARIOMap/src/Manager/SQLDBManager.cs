@@ -1117,6 +1117,14 @@ namespace LANVARIO.Map.Manager
                     currentLARDB = LARMapInfo.LARInfo.Database;
                 }
                 filter = ReplaceFilerLMI(filter);
+                SqlParameter paramCurrentLARDB = new SqlParameter("@CurrentLARDB", currentLARDB);
+                SqlParameter paramFilter = new SqlParameter("@filter", filter);
+                SqlParameter paramTableName = new SqlParameter("@tableName", tableName);
+                SqlParameter paramWhere = new SqlParameter("@whereClause", whereClause);
+                dbCommand.Parameters.Add(paramCurrentLARDB);
+                dbCommand.Parameters.Add(paramFilter);
+                dbCommand.Parameters.Add(paramTableName);
+                dbCommand.Parameters.Add(paramWhere);
                 tractInfoSet = sqlDatabase.ExecuteDataSet(dbCommand);
 
             }
