@@ -271,7 +271,7 @@ namespace LANVARIO.Map.Manager
                 unselectedIds = string.Empty;
 
                 defaultBranchPointStyle = new SimpleVectorPointStyle(34,
-                    Color.FromName("#00FF00"), 14);
+                    ColorTranslator.FromHtml("#00FF00"), 14);
                 // A clone, so that replacing or changing the style to apply does not change
                 // defaultBranchPointStyle.
                 defaultBranchPointStyleToApply = defaultBranchPointStyle.Clone() as BasePointStyle;
