@@ -713,7 +713,10 @@ namespace LANVARIO.Map.Manager
                             // when there is no match.
                             demogVar.ParentID = dtResult.Rows[0]["ParentID"].ToString();
                         }
-                        dtResult.Clear();
+                        if (dtResult != null)
+                        {
+                            dtResult.Clear();
+                        }
 
                         // Keyed by VarName, so two legacy variables with the same name make Add
                         // throw.
