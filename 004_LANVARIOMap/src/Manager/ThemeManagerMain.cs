@@ -206,7 +206,7 @@ namespace LANVARIO.Map.Manager
                 {
                     result.ParentID = dtDemoVars.Rows[0]["ParentID"].ToString();
                 }
-                dtDemoVars.Clear();
+                if (dtDemoVars != null) dtDemoVars.Clear();
                 dtDemoVars = null;
             }
             ThematicOverlaySelectedLayer = result;
@@ -524,7 +524,7 @@ namespace LANVARIO.Map.Manager
                 {
                     result.ParentID = dtDemoVars.Rows[0]["ParentID"].ToString();
                 }
-                dtDemoVars.Clear();
+                if (dtDemoVars != null) dtDemoVars.Clear();
                 dtDemoVars = null;
             }
             DotDensitySelectedLayer = result;
