@@ -640,7 +640,7 @@ namespace LANVARIO.Map.Manager
 						sm.ClearOutlineLayer();
 					}
 				}
-				else
+				else if (MapControl != null)
 				{
 					this.MapControl.LoadLegacyOutline(_legacyManager.MapInfoSettings.OutLineDosName);
 				}
@@ -664,7 +664,7 @@ namespace LANVARIO.Map.Manager
 				LoadLegacyManualLabels(map);
 
 				//6. Clip Region
-				if (!string.IsNullOrEmpty(_legacyManager.MapInfoSettings.ClipDosName))
+				if (MapControl != null && !string.IsNullOrEmpty(_legacyManager.MapInfoSettings.ClipDosName))
 				{
 					this.MapControl.SetLegacyClipRegion(_legacyManager.MapInfoSettings.ClipDosName);
 				}
@@ -722,6 +722,10 @@ namespace LANVARIO.Map.Manager
 			Logger.Write(string.Format("{0}.{1}", MethodBase.GetCurrentMethod().ReflectedType,
 				MethodBase.GetCurrentMethod()));
 			LegacyMapInfo settings = _legacyManager.MapInfoSettings;
+			if (MapControl == null)
+			{
+				return;
+			}
 			//Sidebar Legend
 			this.MapControl.IsLegendVisible = !settings.HideSideLegend;
 			this.MapControl.ShowLegendBar();
