@@ -53,11 +53,9 @@ namespace LANVARIO.Map
 
                                 if (oModThemeBin.LegendRow.Visible)
                                 {
-                                    // This row has four fields: "text(count) |index|index". Field
-                                    // 1 carries the index, not the count, so any reader of field 1
-                                    // sees the bin number.
+                                    // This row has four fields: "text(count) |count|index".
                                     listRangeThemeDist.Add(string.Format(" {0,-10:0,0}({1}) |{2}|{3}", ThemeManager.Instance.RangeThemeFrame.Bin[iLegendData].ToString(),
-                                                       oModThemeBin.RecordCount.ToString(), iLegendData.ToString(), iLegendData.ToString()));
+                                                       oModThemeBin.RecordCount.ToString(), oModThemeBin.RecordCount.ToString(), iLegendData.ToString()));
 
                                 }
                             }
@@ -66,7 +64,7 @@ namespace LANVARIO.Map
                                 if (oModThemeBin.LegendRow.Visible)
                                 {
                                     listRangeThemeDist.Add(string.Format(" {0,-10:0,0}({1}) |{2}|{3}", ThemeManager.Instance.RangeThemeFrame.Bin[iLegendData].ToString(),
-                                                        oModThemeBin.RecordCount.ToString(), iLegendData.ToString(), iLegendData.ToString()));
+                                                        oModThemeBin.RecordCount.ToString(), oModThemeBin.RecordCount.ToString(), iLegendData.ToString()));
 
                                 }
 
@@ -80,7 +78,7 @@ namespace LANVARIO.Map
                                 if (oModThemeBin.LegendRow.Visible)
                                 {
                                     listRangeThemeDist.Add(string.Format(" {0,-10:0,0}|{1}|{2}", ThemeManager.Instance.RangeThemeFrame.Bin[iLegendData].ToString(),
-                                                       iLegendData.ToString(), iLegendData.ToString()));
+                                                       oModThemeBin.RecordCount.ToString(), iLegendData.ToString()));
 
                                 }
                             }
@@ -89,7 +87,7 @@ namespace LANVARIO.Map
                                 if (oModThemeBin.LegendRow.Visible)
                                 {
                                     listRangeThemeDist.Add(string.Format(" {0,-10:0,0}|{1}|{2}", ThemeManager.Instance.RangeThemeFrame.Bin[iLegendData].ToString(),
-                                                        iLegendData.ToString(), iLegendData.ToString()));
+                                                        oModThemeBin.RecordCount.ToString(), iLegendData.ToString()));
 
                                 }
 
@@ -424,7 +422,7 @@ namespace LANVARIO.Map
                                 if (oModThemeBin.LegendRow.Visible)
                                 {
                                     listRangeThemeDist.Add(string.Format(" {0,-10:0,0}({1}) |{2}|{3}", ThemeManager.Instance.OverlayThemeFrame.Bin[iLegendData].ToString(),
-                                                       oModThemeBin.RecordCount.ToString(), iLegendData.ToString(), iLegendData.ToString()));
+                                                       oModThemeBin.RecordCount.ToString(), oModThemeBin.RecordCount.ToString(), iLegendData.ToString()));
 
                                 }
                             }
@@ -433,7 +431,7 @@ namespace LANVARIO.Map
                                 if (oModThemeBin.LegendRow.Visible)
                                 {
                                     listRangeThemeDist.Add(string.Format(" {0,-10:0,0}({1}) |{2}|{3}", ThemeManager.Instance.OverlayThemeFrame.Bin[iLegendData].ToString(),
-                                                        oModThemeBin.RecordCount.ToString(), iLegendData.ToString(), iLegendData.ToString()));
+                                                        oModThemeBin.RecordCount.ToString(), oModThemeBin.RecordCount.ToString(), iLegendData.ToString()));
 
                                 }
 
@@ -447,7 +445,7 @@ namespace LANVARIO.Map
                                 if (oModThemeBin.LegendRow.Visible)
                                 {
                                     listRangeThemeDist.Add(string.Format(" {0,-10:0,0}|{1}|{2}", ThemeManager.Instance.OverlayThemeFrame.Bin[iLegendData].ToString(),
-                                                       iLegendData.ToString(), iLegendData.ToString()));
+                                                       oModThemeBin.RecordCount.ToString(), iLegendData.ToString()));
 
                                 }
                             }
@@ -456,7 +454,7 @@ namespace LANVARIO.Map
                                 if (oModThemeBin.LegendRow.Visible)
                                 {
                                     listRangeThemeDist.Add(string.Format(" {0,-10:0,0}|{1}|{2}", ThemeManager.Instance.OverlayThemeFrame.Bin[iLegendData].ToString(),
-                                                        iLegendData.ToString(), iLegendData.ToString()));
+                                                        oModThemeBin.RecordCount.ToString(), iLegendData.ToString()));
 
                                 }
 
