@@ -15,6 +15,7 @@ namespace LANVARIO.Map
 
     public partial class MapControl : UserControl
     {
+        private bool isCloningRangeLegend;
         /// <summary>
         /// Builds the range-theme legend as a single bitmap in the given side panel. It returns
         /// true only when at least one row was drawn. It returns false at once, without running the
@@ -154,8 +155,8 @@ namespace LANVARIO.Map
             {
                 // This runs after every path inside the try, including handled exceptions.
                 // CloneLegend reaches ShowLegend again through CloneRangeThemeLegend, so
-                // isLegendOnMap governs that re-entry.
-                if (isLegendOnMap)
+                // that re-entry does not clone the legend again.
+                if (isLegendOnMap && !isCloningRangeLegend)
                 {
                     CloneLegend();
                 }
@@ -288,7 +289,15 @@ namespace LANVARIO.Map
             bool result = false;
             if (ThemeManager.Instance.GetTheme != null & rangeThemeLegendLayer)
             {
-                result = ShowLegend(this.map_LANVARIOLegendRangeTheme);
+                isCloningRangeLegend = true;
+                try
+                {
+                    result = ShowLegend(this.map_LANVARIOLegendRangeTheme);
+                }
+                finally
+                {
+                    isCloningRangeLegend = false;
+                }
                 // On the first layout the range panel goes to the map corner and the main legend
                 // goes under it. For example, with the corner at (10,20) and a range panel 150
                 // high, the main legend goes to (10,170).
