@@ -167,13 +167,17 @@ namespace LANVARIO.Map
                                     }
                                     else
                                     {
-                                        // This branch walks every source of the layer, not just
-                                        // the current one, and it runs once for each non-matching
-                                        // source index. The ContainsKey check keeps the first key
+                                        // This branch walks every source of the layer except the
+                                        // data label sources, not just the current one, and it runs
+                                        // once for each non-matching source index. The ContainsKey check keeps the first key
                                         // list collected for each source on later passes.
                                         labelkeys.Clear();
                                         foreach (LabelSource labelSource in mapLayer.Sources)
                                         {
+                                            if (labelSource.Name.Contains("LabelSorce"))
+                                            {
+                                                continue;
+                                            }
                                             System.Collections.Generic.List<Key> keys = new System.Collections.Generic.List<Key>();
                                             foreach (Label label in labelSource.Labels)
                                             {
