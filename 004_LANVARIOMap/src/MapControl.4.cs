@@ -322,6 +322,12 @@ namespace LANVARIO.Map
                         //Find Area.
                         for (int i = 0; i < MapInfo.Engine.Session.Current.Selections.DefaultSelection.Count; i++)
                         {
+                            // Selections that added no area entry get -1, so iarea position i
+                            // matches selection position i and a measured selection wins.
+                            while (iarea.Count < i)
+                            {
+                                iarea.Add(-1);
+                            }
                             objColumn = MapInfo.Engine.Session.Current.Selections.DefaultSelection[i].Table.TableInfo.Columns["obj"] as GeometryColumn;
                             if (objColumn != null)
                             {
@@ -371,6 +377,11 @@ namespace LANVARIO.Map
                                     }
                                 }
                             }
+                        }
+
+                        while (iarea.Count < MapInfo.Engine.Session.Current.Selections.DefaultSelection.Count)
+                        {
+                            iarea.Add(-1);
                         }
 
                         //select the selection whose area is greater
@@ -693,6 +704,7 @@ namespace LANVARIO.Map
                     {
                         string alias = string.Empty;
                         FeatureLayer layer = null;
+                        int sourceIndex = -1;
                         // Otherwise only selections from the theme, dot-density or cbank2 layers
                         // are accepted. The last matching selection becomes the source.
                         for (int i = 0; i < MapInfo.Engine.Session.Current.Selections.DefaultSelection.Count; i++)
@@ -714,12 +726,17 @@ namespace LANVARIO.Map
                             }
                             else
                             {
-                                iarea.Add(0);
+                                // Every selection gets a placeholder below any real area, so
+                                // only the source selection can hold the largest entry.
+                                iarea.Add(-1);
+                                continue;
                             }
                             if (layer != null)
                             {
                                 outlineFeatureCollection = MapInfo.Engine.Session.Current.Selections.DefaultSelection[i];
+                                sourceIndex = i;
                             }
+                            iarea.Add(-1);
                         }
                         if (layer != null)
                         {
@@ -728,11 +745,11 @@ namespace LANVARIO.Map
                             try
                             {
                                 resultFeature = processor.Combine(outlineFeatureCollection);
-                                iarea.Add(((MultiPolygon)resultFeature.Geometry).Area(AreaUnit.SquareMiles));
+                                iarea[sourceIndex] = ((MultiPolygon)resultFeature.Geometry).Area(AreaUnit.SquareMiles);
                             }
                             catch (Exception ex)
                             {
-                                iarea.Add(0);
+                                iarea[sourceIndex] = 0;
                             }
 
                         }
