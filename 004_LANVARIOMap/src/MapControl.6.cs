@@ -155,12 +155,12 @@ namespace LANVARIO.Map
 
                 // This removes the legend frames left by the range theme, matched by either of two
                 // alias names, when that theme is not shown.
-                for (int count = 0; count < this.legendControl.Legend.Frames.Count; count++)
+                for (int count = this.legendControl.Legend.Frames.Count - 1; count >= 0; count--)
                 {
                     if (this.legendControl.Legend.Frames[count].Alias == "Range_Legend_Alias")
                         this.legendControl.Legend.Frames.Remove(this.legendControl.Legend.Frames[count]);
 
-                    if (this.legendControl.Legend.Frames[count].Alias == "RangeLegend_Alias")
+                    else if (this.legendControl.Legend.Frames[count].Alias == "RangeLegend_Alias")
                         this.legendControl.Legend.Frames.RemoveAt(count);
                 }
                 return false;
@@ -217,12 +217,12 @@ namespace LANVARIO.Map
                 this.CleanLegends(this.lanvarioOverlayLegendControl);
                 // This removes the frames left by the overlay theme, matched by either of two
                 // alias names, when that theme is not shown.
-                for (int count = 0; count < this.legendControl.Legend.Frames.Count; count++)
+                for (int count = this.legendControl.Legend.Frames.Count - 1; count >= 0; count--)
                 {
                     if (this.legendControl.Legend.Frames[count].Alias == "RangeOverlay_Legend_Alias")
                         this.legendControl.Legend.Frames.Remove(this.legendControl.Legend.Frames[count]);
 
-                    if (this.legendControl.Legend.Frames[count].Alias == "LegendFrame1")
+                    else if (this.legendControl.Legend.Frames[count].Alias == "LegendFrame1")
                         this.legendControl.Legend.Frames.Remove(this.legendControl.Legend.Frames[count]);
                 }
                 return false;
