@@ -85,8 +85,8 @@ namespace LANVARIO.Map
                             // dialog opened. With one prior area it equals that area's name, so
                             // the map is rebuilt only when the node differs from what is already
                             // on screen. If no area was selected before, AssessmentFileName is
-                            // null and this call throws, which sends control to the outer handler.
-                            if (!AssessmentFileName.Equals(CurrentAssessmentFileName))
+                            // null and never matches, so the map is rebuilt for each area.
+                            if (!String.Equals(AssessmentFileName, CurrentAssessmentFileName))
                             {
                                 ClearOutline();
                                 mapConfigSettingForm1.SetSelectedTab(false);
@@ -189,7 +189,7 @@ namespace LANVARIO.Map
                         // The original selection is re-applied only if the view was changed away
                         // from it. Otherwise the controls are enabled again here, because the
                         // re-applied path does not call EnableDisableControls(true).
-                        if (!AssessmentFileName.Equals(CurrentAssessmentFileName))
+                        if (!String.Equals(AssessmentFileName, CurrentAssessmentFileName))
                         {
                             WaitForResponse();
                             ClearOutline();
@@ -225,7 +225,7 @@ namespace LANVARIO.Map
                         {
                             WaitForResponse();
                             CurrentAssessmentFileName = node.Name;
-                            if (!AssessmentFileName.Equals(CurrentAssessmentFileName))
+                            if (!String.Equals(AssessmentFileName, CurrentAssessmentFileName))
                             {
                                 ClearOutline();
                                 mapConfigSettingForm1.SetSelectedTab(false);
@@ -261,7 +261,7 @@ namespace LANVARIO.Map
                     }
                     finally
                     {
-                        if (!AssessmentFileName.Equals(CurrentAssessmentFileName))
+                        if (!String.Equals(AssessmentFileName, CurrentAssessmentFileName))
                         {
                             WaitForResponse();
                             ClearOutline();
