@@ -765,6 +765,7 @@ namespace LANVARIO.Map
                 xmlContent = SQLDBManager.Instance.GetMapsLayerSettingsFromDB(savedID, MapsLayerKeys.LayerSettings, counter.ToString());
                 if (string.IsNullOrEmpty(xmlContent))
                 {
+                    layer = null;
                     break;
                 }
                 xmlContent = xmlContent.Replace("&#x1", "");
