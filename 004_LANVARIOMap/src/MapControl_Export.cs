@@ -310,39 +310,39 @@ namespace LANVARIO.Map
 					switch (savedAssessmentFileExt)
 					{
 						case 1:
-							// The per-map suffix is spliced in before the extension by text
-							// replacement. For example, "C:\out\area.bmp" with a current name of "
-							// North " becomes "C:\out\area_North.bmp". If the chosen name does not
-							// contain the expected extension, Replace changes nothing and every
-							// map in the batch is written to the same file.
-							exportImage.Save(SavedAssessmentFileName.Replace(".bmp", "_" + CurrentAssessmentFileName.Trim() + ".bmp"), System.Drawing.Imaging.ImageFormat.Bmp);
+							// The per-map suffix is added after the base file name, followed by
+							// the expected extension. For example, "C:\out\area.bmp" with a current name of "
+							// North " becomes "C:\out\area_North.bmp". Whatever extension the
+							// chosen name carries is replaced by the expected one, so each map in
+							// the batch is written to its own file.
+							exportImage.Save(GetBatchFileName(SavedAssessmentFileName, CurrentAssessmentFileName.Trim(), ".bmp"), System.Drawing.Imaging.ImageFormat.Bmp);
 							break;
 						case 2:
-							exportImage.Save(SavedAssessmentFileName.Replace(".wmf", "_" + CurrentAssessmentFileName.Trim() + ".wmf"), System.Drawing.Imaging.ImageFormat.Wmf);
+							exportImage.Save(GetBatchFileName(SavedAssessmentFileName, CurrentAssessmentFileName.Trim(), ".wmf"), System.Drawing.Imaging.ImageFormat.Wmf);
 							break;
 						case 3:
-							exportImage.Save(SavedAssessmentFileName.Replace(".jpeg", "_" + CurrentAssessmentFileName.Trim() + ".jpeg"), System.Drawing.Imaging.ImageFormat.Jpeg);
+							exportImage.Save(GetBatchFileName(SavedAssessmentFileName, CurrentAssessmentFileName.Trim(), ".jpeg"), System.Drawing.Imaging.ImageFormat.Jpeg);
 							break;
 						case 4:
-							exportImage.Save(SavedAssessmentFileName.Replace(".gif", "_" + CurrentAssessmentFileName.Trim() + ".gif"), System.Drawing.Imaging.ImageFormat.Gif);
+							exportImage.Save(GetBatchFileName(SavedAssessmentFileName, CurrentAssessmentFileName.Trim(), ".gif"), System.Drawing.Imaging.ImageFormat.Gif);
 							break;
 						case 5:
-							exportImage.Save(SavedAssessmentFileName.Replace(".tif", "_" + CurrentAssessmentFileName.Trim() + ".tif"), System.Drawing.Imaging.ImageFormat.Tiff);
+							exportImage.Save(GetBatchFileName(SavedAssessmentFileName, CurrentAssessmentFileName.Trim(), ".tif"), System.Drawing.Imaging.ImageFormat.Tiff);
 							break;
 						case 6:
-							exportImage.Save(SavedAssessmentFileName.Replace(".png", "_" + CurrentAssessmentFileName.Trim() + ".png"), System.Drawing.Imaging.ImageFormat.Png);
+							exportImage.Save(GetBatchFileName(SavedAssessmentFileName, CurrentAssessmentFileName.Trim(), ".png"), System.Drawing.Imaging.ImageFormat.Png);
 							break;
 						case 7:
 							Leadtools.RasterImage rImage = new Leadtools.RasterImage(exportImage);
 							Leadtools.Codecs.RasterCodecs codec = new Leadtools.Codecs.RasterCodecs();
-							codec.Save(rImage, SavedAssessmentFileName.Replace(".psd", "_" + CurrentAssessmentFileName.Trim() + ".psd"), Leadtools.RasterImageFormat.PsdCmyk, 24);
+							codec.Save(rImage, GetBatchFileName(SavedAssessmentFileName, CurrentAssessmentFileName.Trim(), ".psd"), Leadtools.RasterImageFormat.PsdCmyk, 24);
 							rImage.Dispose();
 							codec.Dispose();
 							break;
 						default:
 							// The default case mirrors case 1, so an unexpected index still
 							// produces a bitmap file.
-							exportImage.Save(SavedAssessmentFileName.Replace(".bmp", "_" + CurrentAssessmentFileName.Trim() + ".bmp"), System.Drawing.Imaging.ImageFormat.Bmp);
+							exportImage.Save(GetBatchFileName(SavedAssessmentFileName, CurrentAssessmentFileName.Trim(), ".bmp"), System.Drawing.Imaging.ImageFormat.Bmp);
 							break;
 					}
 					// re-enable the grid
@@ -369,6 +369,11 @@ namespace LANVARIO.Map
 			{
 				Cursor.Current = Cursors.Default;
 			}
+		}
+
+		private static string GetBatchFileName(string fileName, string suffix, string extension)
+		{
+			return Path.Combine(Path.GetDirectoryName(fileName), Path.GetFileNameWithoutExtension(fileName) + "_" + suffix + extension);
 		}
 
 		/// <summary>
