@@ -315,8 +315,10 @@ namespace LANVARIO.Map
                 //enable controls after map operation
                 MapControl.EnableDisableControls(true);
             }
-            catch
+            catch (Exception ex)
             {
+                MapControl.EnableDisableControls(true);
+                ExceptionPolicy.HandleException(ex, "ExceptionPolicy");
             }
         }
 
@@ -453,7 +455,7 @@ namespace LANVARIO.Map
                     if (closeTable || featureLayerTemp == null)
                     {
                         featureLayerTemp = new FeatureLayer(tableTemp);
-                        MapControl.Map.Map.Layers.Insert(8, featureLayerTemp);
+                        MapControl.Map.Map.Layers.Insert((MapControl.Map.Map.Layers.Count > 8 ? 8 : Math.Max(MapControl.Map.Map.Layers.Count - 1, 0)), featureLayerTemp);
                     }
                     else
                     {
@@ -821,7 +823,7 @@ namespace LANVARIO.Map
                         if ((featureStyleModifier != null && !ThemeManager.Instance.ApplyTheme ) || isActiveFilterEmpty)
                         {
                             //this composite style has been modified for NM - [*] - Assessment Percentage Background
-                            CompositeStyle cStyle = new CompositeStyle(featureOverrideStyleModifier.Style.AreaStyle,
+                            CompositeStyle cStyle = (featureOverrideStyleModifier == null) ? null : new CompositeStyle(featureOverrideStyleModifier.Style.AreaStyle,
                                                     featureOverrideStyleModifier.Style.LineStyle,
                                                     featureOverrideStyleModifier.Style.TextStyle,
                                                     featureOverrideStyleModifier.Style.SymbolStyle);
