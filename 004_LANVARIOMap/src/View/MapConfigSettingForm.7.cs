@@ -392,7 +392,10 @@ namespace LANVARIO.Map.View
             {
                 strFinal = strFinal.Substring(0, strFinal.Length - 2);
             }
-            strFinal = strFinal.Remove(strFinal.LastIndexOf(","));
+            if (strFinal != null && strFinal.LastIndexOf(",") >= 0)
+            {
+                strFinal = strFinal.Remove(strFinal.LastIndexOf(","));
+            }
             return strFinal + strPieces;
         }
 
