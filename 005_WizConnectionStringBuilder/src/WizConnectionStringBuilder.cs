@@ -175,8 +175,8 @@ namespace WizConnectionStringBuilder
                 odbcSource += Password == null ? "" : FormatKeyValuePair("Password", Password, false);
                 odbcSource += InitialCatalog == null ? "" : FormatKeyValuePair("Initial Catalog", InitialCatalog, false);
                 odbcSource += PersistSecurityInfo == null ? "" : FormatKeyValuePair("Persist Security Info", PersistSecurityInfo, false);
-                odbcSource += GetTrustServerCertificateValue() == "1" ? "" : string.Format("TrustServerCertificate={0};", "yes");
-                odbcSource += GetEncryptionValue() == "1" ? "" : string.Format("Encrypt={0};", "yes");
+                odbcSource += GetTrustServerCertificateValue() != "1" ? "" : string.Format("TrustServerCertificate={0};", "yes");
+                odbcSource += GetEncryptionValue() != "1" ? "" : string.Format("Encrypt={0};", "yes");
                 odbcSource += !IncludeProvider ? "" : FormatKeyValuePair("Provider", provider, false) + FormatKeyValuePair("DataTypeCompatibility", dataTypeCompatibility, false);
 
             }

@@ -69,15 +69,15 @@ namespace CSharpTests
         {
             string s = new ConnectionStringBuilder().GetConnectionString("db1", "user", "pw", "Wiz", "False");
             Assert.AreEqual("Data Source=db1;User ID=user;Password=pw;Initial Catalog=Wiz;Persist Security Info=False;"
-                + "TrustServerCertificate=yes;Encrypt=yes;Provider=SQLOLEDB.1;DataTypeCompatibility=80;", s);
+                + "Provider=SQLOLEDB.1;DataTypeCompatibility=80;", s);
         }
 
         [Test]
-        public void SettingsOfOneLeaveOutTrustAndEncryptAndNoProviderOnRequest()
+        public void SettingsOfOneAddTrustAndEncryptAndNoProviderOnRequest()
         {
             WriteSettings("DataTypeCompatibility", "80", "TrustServerCertificate", "1", "Encryption", "1");
             string s = new ConnectionStringBuilder().GetConnectionString("db1", "user", null, "Wiz", null, false);
-            Assert.AreEqual("Data Source=db1;User ID=user;Initial Catalog=Wiz;", s);
+            Assert.AreEqual("Data Source=db1;User ID=user;Initial Catalog=Wiz;TrustServerCertificate=yes;Encrypt=yes;", s);
         }
 
         [Test]
