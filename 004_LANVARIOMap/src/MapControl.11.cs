@@ -98,7 +98,7 @@ namespace LANVARIO.Map
                     #region *** Remove Previous Range Legend From Legend ***
                     // Frames under either range alias are taken out before the new frame goes in,
                     // so the legend keeps one range frame.
-                    for (int i = 0; i < this.legendControl.Legend.Frames.Count; i++)
+                    for (int i = this.legendControl.Legend.Frames.Count - 1; i >= 0; i--)
                     {
                         if (legendControl.Legend.Frames[i].Alias == "Range_Legend_Alias")
                         {
@@ -333,7 +333,7 @@ namespace LANVARIO.Map
             else
             {
                 CleanLegends(map_LANVARIOLegendRangeTheme);
-                for (int i = 0; i < this.legendControl.Legend.Frames.Count; i++)
+                for (int i = this.legendControl.Legend.Frames.Count - 1; i >= 0; i--)
                 {
                     if (legendControl.Legend.Frames[i].Alias == "Range_Legend_Alias")
                     {
@@ -406,7 +406,7 @@ namespace LANVARIO.Map
                 // Without an overlay, frames with the overlay alias or "LegendFrame1" are removed
                 // from the legend.
                 CleanLegends(map_LANVARIOLegendOverlayTheme);
-                for (int i = 0; i < this.legendControl.Legend.Frames.Count; i++)
+                for (int i = this.legendControl.Legend.Frames.Count - 1; i >= 0; i--)
                 {
                     if (legendControl.Legend.Frames[i].Alias == "RangeOverlay_Legend_Alias")
                     {

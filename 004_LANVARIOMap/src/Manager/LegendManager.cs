@@ -571,11 +571,11 @@ namespace LANVARIO.Map.Manager {
             Font frameSubTitleFont = new Font("Arial", 9);
 
             List<Image> legendImage = new List<Image>();
-            for (int i = 0; i < legend.Frames.Count; i++) {
+            for (int i = legend.Frames.Count - 1; i >= 0; i--) {
                 if (legend.Frames[i].Alias == "PieChart_Alias") {
                     legend.Frames.RemoveAt(i);
                 }
-                if (legend.Frames[i].Alias == "PieCircleChart_Alias") {
+                else if (legend.Frames[i].Alias == "PieCircleChart_Alias") {
                     legend.Frames.RemoveAt(i);
                 }
             }
