@@ -108,9 +108,9 @@ namespace LANVARIO.Map.Controls
             string eKey = e.KeyChar.ToString();
             char[] amntArr = txtMiles.Text.ToCharArray();
 
-            // Once the text holds a dot, only digits and control keys pass, so a second dot is
-            // blocked.
-            if (amntArr.Contains('.'))
+            // Once the text holds the decimal separator, only digits and control keys pass, so a
+            // second separator is blocked.
+            if (amntArr.Contains(numberSymbol[0]))
             {
                 if (!char.IsControl(e.KeyChar) && !(char.IsDigit(e.KeyChar)))
                 {
@@ -118,17 +118,17 @@ namespace LANVARIO.Map.Controls
                 }
 
             }
-            else if (!(char.IsControl(e.KeyChar)) && !(char.IsDigit(e.KeyChar)) && !(object.Equals(e.KeyChar, '.')))
+            else if (!(char.IsControl(e.KeyChar)) && !(char.IsDigit(e.KeyChar)) && !eKey.Equals(numberSymbol))
             {
                 e.Handled = true;
             }
 
-            // A digit is blocked once the text has a dot followed by two digits, which caps input
-            // at two decimals, for example "12.34".
+            // A digit is blocked once the text has the separator followed by two digits, which caps
+            // input at two decimals, for example "12.34".
             if (char.IsDigit(e.KeyChar))
             {
-                if (txtMiles.Text.IndexOf('.') > -1 &&
-                    txtMiles.Text.Substring(txtMiles.Text.IndexOf('.')).Length >= 3)
+                if (txtMiles.Text.IndexOf(numberSymbol) > -1 &&
+                    txtMiles.Text.Substring(txtMiles.Text.IndexOf(numberSymbol)).Length >= 3)
                 {
                     e.Handled = true;
                     return;
@@ -136,9 +136,8 @@ namespace LANVARIO.Map.Controls
             }
             else
             {
-                // Handled is only ever set to true, so a key blocked above stays blocked. In
-                // effect only "." is accepted as the separator.
-                if (!eKey.Equals(numberSymbol) && !(object.Equals(eKey, "\b")) && (object.Equals(e.KeyChar, '.') == false))
+                // Handled is only ever set to true, so a key blocked above stays blocked.
+                if (!eKey.Equals(numberSymbol) && !(object.Equals(eKey, "\b")))
                 {
                     e.Handled = true;
                 }
