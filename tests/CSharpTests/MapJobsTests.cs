@@ -74,6 +74,10 @@ namespace CSharpTests
             Assert.That(workspace.GetSavedMapList(0, UserId).Single().MapName, Is.EqualTo("Lending 2016"));
             SQLDBManager.Instance.DeleteMapByMapName("Lending 2016");
             Assert.That(workspace.GetSavedMapList(0, UserId), Is.Empty);
+
+            // A map of the older format opens on a manager that has no map control too.
+            int legacy = SQLDBManager.Instance.InsertSavedMapSettingsIntoDB(0, "Old", "[MapInfo]\r\nMapName=Old\r\nAreaYear=2010\r\n[LayerInfo]\r\n", null, UserId, SavedMapType.SavedMap);
+            Assert.That(workspace.OpenSavedMap(legacy, false), Is.True);
         }
 
         [Test]
@@ -106,6 +110,14 @@ namespace CSharpTests
 
                 Assert.That(new MapConfigFileManager(map).LoadConfigurationfile(map.GetmapConfigSettingFromDB()), Is.True);
                 Assert.That(map.DefaultPieChartSettings.Diameter, Is.EqualTo(2));
+
+                // Saved twice from the theme page, the range colours keep their band order.
+                map.MapAppPath = ProgramFolder;
+                LANVARIOThematicShading shading = new LANVARIOThematicShading(ThemeType.Range, map, RangeApplyPrefrence.Default, OverlayApplyPrefrence.Default);
+                shading.SaveThemeSettingsInMapConfigXML();
+                shading.SaveThemeSettingsInMapConfigXML();
+                Assert.That(map.DefaultRangeThemeColourList.FillColor1, Is.EqualTo("255,255,178"));
+                Assert.That(map.DefaultRangeThemeColourList.FillColor4, Is.EqualTo("227,26,28"));
             }
         }
 
@@ -135,6 +147,24 @@ namespace CSharpTests
                 ThemeManager.Instance.ShowPie("Tract", AreaType.Tract, table, false);
                 Assert.That(ThemeManager.Instance.GetPieTheme.Categories.Count, Is.EqualTo(2));
                 Assert.That(ThemeManager.Instance.GetPieTheme.Size.Width, Is.EqualTo(0.5));
+            }
+        }
+
+        [Test]
+        public void DotDensityThemeIsShownOverTheDataTable()
+        {
+            using (MapControl map = new MapControl())
+            {
+                new MapConfigFileManager(map).LoadConfigurationfile(ShippedMapConfig());
+                DataTable table = new DataTable();
+                table.Columns.Add("FIPS_55", typeof(string));
+                table.Columns.Add("State", typeof(string));
+                table.Columns.Add("Fld68", typeof(double));
+                table.Rows.Add("17031010100", "17", 120.0);
+
+                ThemeManager.Instance.ShowDotDensity("Tract", AreaType.Tract, table, false);
+                Assert.That(ThemeManager.Instance.IsDotDensityThemeOnMap, Is.True);
+                ThemeManager.Instance.RemoveDotDensityLayer();
             }
         }
 

@@ -187,6 +187,28 @@ namespace CSharpTests
         }
 
         [Test]
+        public void UnselectingAListedAreaLeavesTheAreaOfThatNameInAnotherCountyToPrint()
+        {
+            var dialog = new PrintAndExportDialog();
+            foreach (string county in new[] { "County A", "County B" })
+            {
+                var countyNode = new TriStateTreeNode(county) { Tag = new UserDefinedSettings { HasChild = "1" } };
+                countyNode.Nodes.Add(new TriStateTreeNode("Tract 1") { Tag = new UserDefinedSettings { HasChild = "0", ItemType = "3" } });
+                dialog.Tree.Nodes.Add(countyNode);
+            }
+            dialog.SelectAllCheckedItems(true);
+            ListBox listed = Find<ListBox>(dialog, "listBoxSelectedDataLayers");
+            Assert.AreEqual(2, listed.Items.Count);
+
+            listed.SelectedIndex = 0;
+            typeof(PrintAndExportDialog).GetMethod("ButttonRightOne_Click", BindingFlags.NonPublic | BindingFlags.Instance)
+                .Invoke(dialog, new object[] { null, EventArgs.Empty });
+            Assert.AreEqual(1, listed.Items.Count);
+            Assert.AreEqual(1, dialog.SelectedAssessmentAreaForPrint.Count);
+            Assert.AreEqual(listed.Items[0], dialog.SelectedAssessmentAreaForPrint[0].ParentPath);
+        }
+
+        [Test]
         public void WithoutTheLicenceThePremiumToolsAreHiddenAndOpenNoModule()
         {
             ToolStrip premiumTools = Find<ToolStrip>(toolbar, "PMMmapToolStrip");
