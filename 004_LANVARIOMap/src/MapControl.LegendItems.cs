@@ -733,7 +733,7 @@ namespace LANVARIO.Map
                 lanvarioLegendTheme.Clear();
                 lanvarioLegendTheme.legendframe.Clear();
 
-                List<CustomLegendFrameRow> _listCustomRangeLengendFarmRow = new List<CustomLegendFrameRow>();
+                List<CustomLegendFrameRow> customRangeLegendRows = new List<CustomLegendFrameRow>();
                 List<string> iListRangeTheme = new List<string>();
 
                 iListRangeTheme = ThemeListItem(true, ThemeManager.Instance.GetTheme);
@@ -769,7 +769,7 @@ namespace LANVARIO.Map
                                 {
                                     oRangeThemeItem = new CustomLegendFrameRow(new CompositeStyle(ThemeManager.Instance.GetTheme.Bins[Convert.ToInt32(itemdata[2])].Style.AreaStyle), strTitle);
                                     oRangeThemeItem.Text = itemdata[0];
-                                    _listCustomRangeLengendFarmRow.Add(oRangeThemeItem);
+                                    customRangeLegendRows.Add(oRangeThemeItem);
                                 }
                             }
 
@@ -785,7 +785,7 @@ namespace LANVARIO.Map
                                 oRangeThemeItem.Text = "All Others   (" + ThemeManager.Instance.GetTheme.AllOthersBin.RecordCount.ToString() + ")";
                             else
                                 oRangeThemeItem.Text = "All Others   ";
-                            _listCustomRangeLengendFarmRow.Add(oRangeThemeItem);
+                            customRangeLegendRows.Add(oRangeThemeItem);
                         }
                     }
                 }
@@ -794,10 +794,10 @@ namespace LANVARIO.Map
                     ExceptionPolicy.HandleException(exLayer, "ExceptionPolicy");
                 }
 
-                if (_listCustomRangeLengendFarmRow.Count > 0)
+                if (customRangeLegendRows.Count > 0)
                 {
 
-                    LegendFrame oRangeLegendFrame =LegendFrameFactory.CreateCustomLegendFrame("Range rangedTheme", "Range_Legend_Alias", _listCustomRangeLengendFarmRow.ToArray());
+                    LegendFrame oRangeLegendFrame =LegendFrameFactory.CreateCustomLegendFrame("Range rangedTheme", "Range_Legend_Alias", customRangeLegendRows.ToArray());
                     // Frames from earlier calls, under either alias, are removed. The index steps
                     // back after each removal, so the frame that shifts into the freed slot is
                     // still checked.

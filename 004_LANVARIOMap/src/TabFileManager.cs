@@ -1218,9 +1218,9 @@ namespace LANVARIO.Map
                             // In theme mode the Description is the alias itself, otherwise it is
                             // the boundary layer alias passed as tableName. The reuse checks above
                             // depend on this choice.
-                            TableInfoNative infoNatNative = CreateInfoNativeTable(tableAlias, ThemeManager.Instance.ApplyTheme ? tableAlias : tableName);
+                            TableInfoNative nativeTableInfo = CreateInfoNativeTable(tableAlias, ThemeManager.Instance.ApplyTheme ? tableAlias : tableName);
 
-                            reTable = Session.Current.Catalog.CreateTable(infoNatNative);
+                            reTable = Session.Current.Catalog.CreateTable(nativeTableInfo);
                         }
                     }
                     else
@@ -1229,9 +1229,9 @@ namespace LANVARIO.Map
 
                         isClose = true;
                         reTable.Close();
-                        TableInfoNative infoNatNative = CreateInfoNativeTable(tableAlias, ThemeManager.Instance.ApplyTheme ? tableAlias : tableName);
+                        TableInfoNative nativeTableInfo = CreateInfoNativeTable(tableAlias, ThemeManager.Instance.ApplyTheme ? tableAlias : tableName);
 
-                        reTable = Session.Current.Catalog.CreateTable(infoNatNative);
+                        reTable = Session.Current.Catalog.CreateTable(nativeTableInfo);
                     }
                 }
                 else
@@ -1240,9 +1240,9 @@ namespace LANVARIO.Map
 
                     isClose = true;
 
-                    TableInfoNative infoNatNative = CreateInfoNativeTable(tableAlias, ThemeManager.Instance.ApplyTheme ? tableAlias : tableName);
+                    TableInfoNative nativeTableInfo = CreateInfoNativeTable(tableAlias, ThemeManager.Instance.ApplyTheme ? tableAlias : tableName);
 
-                    reTable = Session.Current.Catalog.CreateTable(infoNatNative);
+                    reTable = Session.Current.Catalog.CreateTable(nativeTableInfo);
                 }
             }
             catch (Exception ex)
@@ -1270,19 +1270,19 @@ namespace LANVARIO.Map
         {
             // The Description set here is what CreateMemoryTable compares on later calls to decide
             // between reusing and rebuilding the table.
-            TableInfoNative infoNatNative = new TableInfoNative(tableAlias);
-            infoNatNative.Temporary = true;
-            infoNatNative.Description = tableName;
+            TableInfoNative nativeTableInfo = new TableInfoNative(tableAlias);
+            nativeTableInfo.Temporary = true;
+            nativeTableInfo.Description = tableName;
             // The column order Name, MapData, Label, geometry, style must match the positional
             // insert-select statements in the ShowArea helpers.
-            infoNatNative.Columns.Add(ColumnFactory.CreateIndexedStringColumn("Name", 254));
-            infoNatNative.Columns.Add(ColumnFactory.CreateIndexedDoubleColumn("MapData"));
-            infoNatNative.Columns.Add(ColumnFactory.CreateIndexedStringColumn("Label", 254));
+            nativeTableInfo.Columns.Add(ColumnFactory.CreateIndexedStringColumn("Name", 254));
+            nativeTableInfo.Columns.Add(ColumnFactory.CreateIndexedDoubleColumn("MapData"));
+            nativeTableInfo.Columns.Add(ColumnFactory.CreateIndexedStringColumn("Label", 254));
             // Geometry is stored in the map's display coordinate system, the same system the map
             // draws in.
-            infoNatNative.Columns.Add(ColumnFactory.CreateFeatureGeometryColumn(((FeatureViewer)MapControl.Map.Map).GetDisplayCoordSys()));
-            infoNatNative.Columns.Add(ColumnFactory.CreateStyleColumn());
-            return infoNatNative;
+            nativeTableInfo.Columns.Add(ColumnFactory.CreateFeatureGeometryColumn(((FeatureViewer)MapControl.Map.Map).GetDisplayCoordSys()));
+            nativeTableInfo.Columns.Add(ColumnFactory.CreateStyleColumn());
+            return nativeTableInfo;
         }
 
 

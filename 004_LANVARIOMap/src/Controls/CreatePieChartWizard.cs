@@ -647,9 +647,9 @@ namespace LANVARIO.Map.Controls
                 {
                                   
                     newFont = new Font("courier", 8, FontStyle.Underline);
-                    Font boldFont = new Font(newFont, FontStyle.Underline);
+                    Font underlineFont = new Font(newFont, FontStyle.Underline);
                     treeChildNode = new TriStateTreeNode("Add New", 7, 7);
-                    treeChildNode.NodeFont = boldFont;
+                    treeChildNode.NodeFont = underlineFont;
                     treeChildNode.ForeColor = Color.Blue;
                     treeChildNode.NodeFont = new Font(treeChildNode.NodeFont.FontFamily, treeChildNode.NodeFont.Size,
                                                       FontStyle.Underline);

@@ -241,7 +241,7 @@ namespace LANVARIO.Map.Controls
 
             try
             {
-                string CustferenceZoneId = string.Empty;
+                string coordinateFileName = string.Empty;
                 if (listBoxFile.SelectedNode != null)
                 {
                     if (listBoxFile.SelectedNode.Index > -1)
@@ -250,8 +250,8 @@ namespace LANVARIO.Map.Controls
                         {
                             // The node text is column 0 of the cached table, the same column
                             // DeleteTempLayerFromDB matches against.
-                            CustferenceZoneId = listBoxFile.SelectedNode.Text;
-                            string strFileNameWithPath = "CustCoordLayer_" + CustferenceZoneId;
+                            coordinateFileName = listBoxFile.SelectedNode.Text;
+                            string strFileNameWithPath = "CustCoordLayer_" + coordinateFileName;
 
                             // The database delete has to come before PopulateCoordinateFile.
                             // DeleteTempLayerFromDB looks the id up in _dtCoordinateFileList, and
@@ -263,7 +263,7 @@ namespace LANVARIO.Map.Controls
                             listBoxFile.Invalidate();
 
                             // Delete Temp Layer 
-                            DeleteTempPointLayer("CustCoordLayer_" + AddCustomCoordinateFile.RemoveSpecialCharacters(CustferenceZoneId.TrimEnd()));
+                            DeleteTempPointLayer("CustCoordLayer_" + AddCustomCoordinateFile.RemoveSpecialCharacters(coordinateFileName.TrimEnd()));
                         }
                     }
                 }

@@ -531,15 +531,15 @@ namespace LANVARIO.Map.Controls
                 {
                     TriStateTreeNode treeNode = null;
 
-                    // The font in nodeTxtoldFont is disposed in the finally block; wineFont is a
+                    // The font in nodeTxtoldFont is disposed in the finally block; underlineFont is a
                     // separate Font built from it and is not disposed there.
                     nodeTxtoldFont = new System.Drawing.Font("courier", 8.0f, FontStyle.Underline);
 
-                    System.Drawing.Font wineFont = new System.Drawing.Font(nodeTxtoldFont, FontStyle.Underline);
+                    System.Drawing.Font underlineFont = new System.Drawing.Font(nodeTxtoldFont, FontStyle.Underline);
 
                     treeNode = new TriStateTreeNode("Add New", 7, 7);
                     treeNode.CheckboxVisible = false;
-                    treeNode.NodeFont = wineFont;
+                    treeNode.NodeFont = underlineFont;
                     treeNode.ForeColor = Color.Blue;
                     treeNode.NodeFont = new System.Drawing.Font(treeNode.NodeFont.FontFamily, treeNode.NodeFont.Size, FontStyle.Underline);
                     treeNode.Tag = "Add New".Replace(" ", "");
@@ -685,10 +685,10 @@ namespace LANVARIO.Map.Controls
 
                     nodeTxtoldFont = new System.Drawing.Font("courier", 8.0f, FontStyle.Underline);
 
-                    System.Drawing.Font wineFont = new System.Drawing.Font(nodeTxtoldFont, FontStyle.Underline);
+                    System.Drawing.Font underlineFont = new System.Drawing.Font(nodeTxtoldFont, FontStyle.Underline);
 
                     treeNode = new TriStateTreeNode("Add New", 7, 7);
-                    treeNode.NodeFont = wineFont;
+                    treeNode.NodeFont = underlineFont;
                     treeNode.ForeColor = Color.Blue;
                     treeNode.NodeFont = new System.Drawing.Font(treeNode.NodeFont.FontFamily, treeNode.NodeFont.Size, FontStyle.Underline);
                     treeNode.Tag = "Add New".Replace(" ", "");

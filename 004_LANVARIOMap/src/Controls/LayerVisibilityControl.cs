@@ -427,7 +427,7 @@ namespace LANVARIO.Map.Controls
     /// </summary>
     private bool SetStyleButtons(Style style)
       {
-      bool rset = true;
+      bool styleSuccess = true;
 
       if (style is AreaStyle)
         {
@@ -508,10 +508,10 @@ namespace LANVARIO.Map.Controls
         this.styleSampleBitmapButtonLine.Enabled = false;
         this.styleSampleBitmapButtonSymbol.Enabled = false;
         _layerStyleType = LANVARIO.Map.Entities.LayerStyleType.Area; ;
-        rset = false;
+        styleSuccess = false;
         }
 
-      return rset;
+      return styleSuccess;
       }
 
     private void styleSampleBitmapButtonArea_Click(object sender, EventArgs e)

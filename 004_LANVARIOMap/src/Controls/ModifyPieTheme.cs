@@ -149,7 +149,7 @@ namespace LANVARIO.Map.Controls
             Control[] bordersamplecontrols = modifyThemeLegendControl.Controls.Find("styleSampleBitmapButtonBorder", true);
             if (bordersamplecontrols.Length > 0)
             {
-                (bordersamplecontrols[0] as StyleSampleBitmapButton).Invalidated += new InvalidateEventHandler(ModifyPieheme_Invalidated);
+                (bordersamplecontrols[0] as StyleSampleBitmapButton).Invalidated += new InvalidateEventHandler(ModifyPieTheme_Invalidated);
 
             }
 
@@ -255,7 +255,7 @@ namespace LANVARIO.Map.Controls
             this.legendControlPreview.AutoScroll = true;
 
         }
-        private void ModifyPieheme_Invalidated(object sender, InvalidateEventArgs e)
+        private void ModifyPieTheme_Invalidated(object sender, InvalidateEventArgs e)
         {
             this.ModifyPieTheme_Boarder_CheckedChanged(sender, null);
         }

@@ -80,10 +80,10 @@ namespace LANVARIO.Map.Controls
             else
             {
                 //A E 2235 For fixed properly Atlas Grid
-                int riginalHorizo = 0;
+                int horizontalPanels = 0;
                 // TryParse leaves 0 on failure, so text like "abc" is treated the same as "0".
-                int.TryParse(txtHorizontalPanel.Text, out riginalHorizo);
-                if (riginalHorizo == 0)
+                int.TryParse(txtHorizontalPanel.Text, out horizontalPanels);
+                if (horizontalPanels == 0)
                 {
                     txtHorizontalPanel.Focus();
                     txtHorizontalPanel.SelectAll();
@@ -91,33 +91,33 @@ namespace LANVARIO.Map.Controls
                 }
                 // Out-of-range text is clamped in the box only: "15" becomes "12" and "-3" becomes
                 // "1".
-                if (riginalHorizo > 12)
+                if (horizontalPanels > 12)
                 {
-                    riginalHorizo = 12;
+                    horizontalPanels = 12;
                     txtHorizontalPanel.Text = "12";
                 }
-                if (riginalHorizo < 1)
+                if (horizontalPanels < 1)
                 {
-                    riginalHorizo = 1;
+                    horizontalPanels = 1;
                     txtHorizontalPanel.Text = "1";
                 }
 
-                int riginalVertical = 0;
-                int.TryParse(txtVerticalPanel.Text, out riginalVertical);
-                if (riginalVertical == 0)
+                int verticalPanels = 0;
+                int.TryParse(txtVerticalPanel.Text, out verticalPanels);
+                if (verticalPanels == 0)
                 {
                     txtVerticalPanel.Focus();
                     txtVerticalPanel.SelectAll();
                     txtVerticalPanel.Text = ThemeManager.Instance.MapControl.VerticalGridSize.ToString();
                 }
-                if (riginalVertical > 12)
+                if (verticalPanels > 12)
                 {
-                    riginalVertical = 12;
+                    verticalPanels = 12;
                     txtVerticalPanel.Text = "12";
                 }
-                if (riginalVertical < 1)
+                if (verticalPanels < 1)
                 {
-                    riginalVertical = 1;
+                    verticalPanels = 1;
                     txtVerticalPanel.Text = "1";
                 }
             }

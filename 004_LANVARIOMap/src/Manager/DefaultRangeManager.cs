@@ -202,7 +202,7 @@ namespace LANVARIO.Map.Manager
         {
             CustomRangeSettings s = new CustomRangeSettings(varType);
             string[] labels = s.RangeLabels;
-            double[] mines = s.RangeMins;
+            double[] mins = s.RangeMins;
             double[] maxes = s.RangeMaxes;
            
             settings.Bin.Clear();
@@ -210,7 +210,7 @@ namespace LANVARIO.Map.Manager
             {
                 if (i < labels.Length)
                 {
-                    bins[i].Min = mines[i];
+                    bins[i].Min = mins[i];
                     bins[i].Max = maxes[i];
                     bins[i].LegendRow.Text = labels[i];
                     settings.Bin.Add(labels[i]);

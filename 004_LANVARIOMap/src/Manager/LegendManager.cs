@@ -687,13 +687,13 @@ namespace LANVARIO.Map.Manager {
         /// error is handled. In those cases the legend keeps any earlier overlay frame.
         /// </summary>
         public bool CreateOverlayLegend(LANVARIOLegendControl lanvarioLegendTheme, MapInfo.Mapping.Legends.Legend legend) {
-            MapInfo.Mapping.Legends.CustomLegendFrameRow customLegendRows = null;
+            MapInfo.Mapping.Legends.CustomLegendFrameRow legendRow = null;
             if (ThemeManager.Instance.GetThemeOverlayTheme == null) {
                 return false;
             }
             try {
                 lanvarioLegendTheme.Clear();
-                List<MapInfo.Mapping.Legends.CustomLegendFrameRow> CustomlLegendmar = new List<CustomLegendFrameRow>();
+                List<MapInfo.Mapping.Legends.CustomLegendFrameRow> legendRows = new List<CustomLegendFrameRow>();
                 List<string> count = new List<string>();
                 count = _mapControl.OverlayThemeListItem(true, ThemeManager.Instance.GetThemeOverlayTheme);
                 // The list is reversed only when Assending is false. Otherwise the rows follow the
@@ -716,9 +716,9 @@ namespace LANVARIO.Map.Manager {
                                 // ranges. An entry with fewer than three fields throws here or at
                                 // the bin lookup, and that ends the loop.
                                 if ((ThemeManager.Instance.GetThemeOverlayTheme.AllowEmptyRanges) || (Convert.ToDouble(val[1]) > 0)) {
-                                    customLegendRows = new CustomLegendFrameRow(new CompositeStyle(ThemeManager.Instance.GetThemeOverlayTheme.Bins[Convert.ToInt32(val[2])].Style.AreaStyle), "");
-                                    customLegendRows.Text = val[0];
-                                    CustomlLegendmar.Add(customLegendRows);
+                                    legendRow = new CustomLegendFrameRow(new CompositeStyle(ThemeManager.Instance.GetThemeOverlayTheme.Bins[Convert.ToInt32(val[2])].Style.AreaStyle), "");
+                                    legendRow.Text = val[0];
+                                    legendRows.Add(legendRow);
                                 }
                             }
                         }
@@ -727,21 +727,21 @@ namespace LANVARIO.Map.Manager {
                     // when the overlay layer is hidden or missing. With ShowRangeCount set and 12
                     // records, its text is "All Others   (12)".
                     if (ThemeManager.Instance.GetThemeOverlayTheme.AllOthersBin.RecordCount > 0) {
-                        customLegendRows = new CustomLegendFrameRow(new CompositeStyle(ThemeManager.Instance.GetThemeOverlayTheme.AllOthersBin.Style.AreaStyle), "");
+                        legendRow = new CustomLegendFrameRow(new CompositeStyle(ThemeManager.Instance.GetThemeOverlayTheme.AllOthersBin.Style.AreaStyle), "");
                         if (ThemeManager.Instance.OverlayThemeFrame.ShowRangeCount) {
-                            customLegendRows.Text = "All Others" + "   (" + ThemeManager.Instance.GetThemeOverlayTheme.AllOthersBin.RecordCount.ToString() + ")";
+                            legendRow.Text = "All Others" + "   (" + ThemeManager.Instance.GetThemeOverlayTheme.AllOthersBin.RecordCount.ToString() + ")";
                         }
                         else {
-                            customLegendRows.Text = "All Others" + "   ";
+                            legendRow.Text = "All Others" + "   ";
                         }
-                        CustomlLegendmar.Add(customLegendRows);
+                        legendRows.Add(legendRow);
                     }
                 }
                 catch { }
                 // The control was already cleared above, so when there are no rows the panel is
                 // left empty and the legend is untouched.
-                if (CustomlLegendmar.Count > 0) {
-                    LegendFrame templegengframe = LegendFrameFactory.CreateCustomLegendFrame("RangeOverlayTheme", "RangeOverlay_Legend_Alias", CustomlLegendmar.ToArray());
+                if (legendRows.Count > 0) {
+                    LegendFrame legendFrame = LegendFrameFactory.CreateCustomLegendFrame("RangeOverlayTheme", "RangeOverlay_Legend_Alias", legendRows.ToArray());
 
                     // Only the first frame with the overlay alias is removed before the new one is
                     // appended at the end.
@@ -751,27 +751,27 @@ namespace LANVARIO.Map.Manager {
                             break;
                         }
                     }
-                    legend.Frames.Insert(legend.Frames.Count, templegengframe);
+                    legend.Frames.Insert(legend.Frames.Count, legendFrame);
 
 
-                    templegengframe.Title = ThemeManager.Instance.OverlayThemeFrame.Title;
-                    templegengframe.SubTitle = ThemeManager.Instance.OverlayThemeFrame.SubTitle;
-                    templegengframe.TitleStyle = ThemeManager.Instance.OverlayThemeFrame.TitleStyle;
-                    templegengframe.SubTitleStyle = ThemeManager.Instance.OverlayThemeFrame.SubTitleStyle;
-                    templegengframe.RowTextStyle = ThemeManager.Instance.OverlayThemeFrame.RowTextStyle;
-                    templegengframe.Border = ThemeManager.Instance.OverlayThemeFrame.Border;
-                    templegengframe.BorderLineStyle = ThemeManager.Instance.OverlayThemeFrame.BorderStyle;
+                    legendFrame.Title = ThemeManager.Instance.OverlayThemeFrame.Title;
+                    legendFrame.SubTitle = ThemeManager.Instance.OverlayThemeFrame.SubTitle;
+                    legendFrame.TitleStyle = ThemeManager.Instance.OverlayThemeFrame.TitleStyle;
+                    legendFrame.SubTitleStyle = ThemeManager.Instance.OverlayThemeFrame.SubTitleStyle;
+                    legendFrame.RowTextStyle = ThemeManager.Instance.OverlayThemeFrame.RowTextStyle;
+                    legendFrame.Border = ThemeManager.Instance.OverlayThemeFrame.Border;
+                    legendFrame.BorderLineStyle = ThemeManager.Instance.OverlayThemeFrame.BorderStyle;
 
-                    lanvarioLegendTheme.legendframe.Add(templegengframe);
+                    lanvarioLegendTheme.legendframe.Add(legendFrame);
 
 
                     Point pt = new Point(0, 0);
-                    Image legendImage = new Bitmap(templegengframe.Width, templegengframe.Height);
+                    Image legendImage = new Bitmap(legendFrame.Width, legendFrame.Height);
                     Graphics g = Graphics.FromImage(legendImage);
                     Rectangle rect = new Rectangle();
-                    rect.Width = templegengframe.Width;
-                    rect.Height = templegengframe.Height;
-                    templegengframe.Draw(g, rect, pt);
+                    rect.Width = legendFrame.Width;
+                    rect.Height = legendFrame.Height;
+                    legendFrame.Draw(g, rect, pt);
                     lanvarioLegendTheme.Add(new LanvarioSideLegendItem(legendImage, string.Empty));
                     return true;
                 }
@@ -790,13 +790,13 @@ namespace LANVARIO.Map.Manager {
         /// is above zero.
         /// </summary>
         public bool CreateOverlayLegend(LanvarioSideLegendControl lanvarioLegendTheme, MapInfo.Mapping.Legends.Legend legend) {
-            MapInfo.Mapping.Legends.CustomLegendFrameRow customLegendRows = null;
+            MapInfo.Mapping.Legends.CustomLegendFrameRow legendRow = null;
             if (ThemeManager.Instance.GetThemeOverlayTheme == null) {
                 return false;
             }
             try {
                 lanvarioLegendTheme.Clear();
-                List<MapInfo.Mapping.Legends.CustomLegendFrameRow> CustomlLegendmar = new List<CustomLegendFrameRow>();
+                List<MapInfo.Mapping.Legends.CustomLegendFrameRow> legendRows = new List<CustomLegendFrameRow>();
                 List<string> count = new List<string>();
                 count = _mapControl.OverlayThemeListItem(true, ThemeManager.Instance.GetThemeOverlayTheme);
                 if (ThemeManager.Instance.OverlayThemeFrame.Assending == false) {
@@ -822,27 +822,27 @@ namespace LANVARIO.Map.Manager {
                                 // non-numeric field throws, and the empty catch below ends the row
                                 // loop.
                                 if ((ThemeManager.Instance.GetThemeOverlayTheme.AllowEmptyRanges) || ((Convert.ToDouble(val[1]) > 0)) || Convert.ToDouble(RFilterTotal)>0) {
-                                    customLegendRows = new CustomLegendFrameRow(new CompositeStyle(ThemeManager.Instance.GetThemeOverlayTheme.Bins[Convert.ToInt32(val[2])].Style.AreaStyle), "");
-                                    customLegendRows.Text = val[0];
-                                    CustomlLegendmar.Add(customLegendRows);
+                                    legendRow = new CustomLegendFrameRow(new CompositeStyle(ThemeManager.Instance.GetThemeOverlayTheme.Bins[Convert.ToInt32(val[2])].Style.AreaStyle), "");
+                                    legendRow.Text = val[0];
+                                    legendRows.Add(legendRow);
                                 }
                             }
                         }
                     }
                     if (ThemeManager.Instance.GetThemeOverlayTheme.AllOthersBin.RecordCount > 0) {
-                        customLegendRows = new CustomLegendFrameRow(new CompositeStyle(ThemeManager.Instance.GetThemeOverlayTheme.AllOthersBin.Style.AreaStyle), "");
+                        legendRow = new CustomLegendFrameRow(new CompositeStyle(ThemeManager.Instance.GetThemeOverlayTheme.AllOthersBin.Style.AreaStyle), "");
                         if (ThemeManager.Instance.OverlayThemeFrame.ShowRangeCount) {
-                            customLegendRows.Text = "All Others" + "   (" + ThemeManager.Instance.GetThemeOverlayTheme.AllOthersBin.RecordCount.ToString() + ")";
+                            legendRow.Text = "All Others" + "   (" + ThemeManager.Instance.GetThemeOverlayTheme.AllOthersBin.RecordCount.ToString() + ")";
                         }
                         else {
-                            customLegendRows.Text = "All Others" + "   ";
+                            legendRow.Text = "All Others" + "   ";
                         }
-                        CustomlLegendmar.Add(customLegendRows);
+                        legendRows.Add(legendRow);
                     }
                 }
                 catch { }
-                if (CustomlLegendmar.Count > 0) {
-                    LegendFrame templegengframe = LegendFrameFactory.CreateCustomLegendFrame("RangeOverlayTheme", "RangeOverlay_Legend_Alias", CustomlLegendmar.ToArray());
+                if (legendRows.Count > 0) {
+                    LegendFrame legendFrame = LegendFrameFactory.CreateCustomLegendFrame("RangeOverlayTheme", "RangeOverlay_Legend_Alias", legendRows.ToArray());
 
                     for (int i = 0; i < legend.Frames.Count; i++) {
                         if (legend.Frames[i].Alias == "RangeOverlay_Legend_Alias") {
@@ -850,27 +850,27 @@ namespace LANVARIO.Map.Manager {
                             break;
                         }
                     }
-                    legend.Frames.Insert(legend.Frames.Count, templegengframe);
+                    legend.Frames.Insert(legend.Frames.Count, legendFrame);
 
 
-                    templegengframe.Title = ThemeManager.Instance.OverlayThemeFrame.Title;
-                    templegengframe.SubTitle = ThemeManager.Instance.OverlayThemeFrame.SubTitle;
-                    templegengframe.TitleStyle = ThemeManager.Instance.OverlayThemeFrame.TitleStyle;
-                    templegengframe.SubTitleStyle = ThemeManager.Instance.OverlayThemeFrame.SubTitleStyle;
-                    templegengframe.RowTextStyle = ThemeManager.Instance.OverlayThemeFrame.RowTextStyle;
-                    templegengframe.Border = ThemeManager.Instance.OverlayThemeFrame.Border;
-                    templegengframe.BorderLineStyle = ThemeManager.Instance.OverlayThemeFrame.BorderStyle;
+                    legendFrame.Title = ThemeManager.Instance.OverlayThemeFrame.Title;
+                    legendFrame.SubTitle = ThemeManager.Instance.OverlayThemeFrame.SubTitle;
+                    legendFrame.TitleStyle = ThemeManager.Instance.OverlayThemeFrame.TitleStyle;
+                    legendFrame.SubTitleStyle = ThemeManager.Instance.OverlayThemeFrame.SubTitleStyle;
+                    legendFrame.RowTextStyle = ThemeManager.Instance.OverlayThemeFrame.RowTextStyle;
+                    legendFrame.Border = ThemeManager.Instance.OverlayThemeFrame.Border;
+                    legendFrame.BorderLineStyle = ThemeManager.Instance.OverlayThemeFrame.BorderStyle;
 
-                    lanvarioLegendTheme.legendframe.Add(templegengframe);
+                    lanvarioLegendTheme.legendframe.Add(legendFrame);
 
 
                     Point pt = new Point(0, 0);
-                    Image legendImage = new Bitmap(templegengframe.Width, templegengframe.Height);
+                    Image legendImage = new Bitmap(legendFrame.Width, legendFrame.Height);
                     Graphics g = Graphics.FromImage(legendImage);
                     Rectangle rect = new Rectangle();
-                    rect.Width = templegengframe.Width;
-                    rect.Height = templegengframe.Height;
-                    templegengframe.Draw(g, rect, pt);
+                    rect.Width = legendFrame.Width;
+                    rect.Height = legendFrame.Height;
+                    legendFrame.Draw(g, rect, pt);
                     lanvarioLegendTheme.Add(new LanvarioSideLegendItem(legendImage, string.Empty));
                     return true;
                 }
@@ -892,7 +892,7 @@ namespace LANVARIO.Map.Manager {
         /// row per theme bin up to maxNoOfIndividualCountInBMW.
         /// </summary>
         public bool CreateBranchMapLegend(LanvarioSideLegendControl lanvarioLegendTheme, MapInfo.Mapping.Legends.Legend legend) {
-            MapInfo.Mapping.Legends.CustomLegendFrameRow customLegendRows = null;
+            MapInfo.Mapping.Legends.CustomLegendFrameRow legendRow = null;
             IndividualValueTheme BranchMappingTheme = ThemeManager.Instance.BranchMappingTheme;
             List<string> keyList = new List<string>();
             if (BranchMappingTheme == null && ThemeManager.Instance.colorByValue != "Default") {
@@ -900,7 +900,7 @@ namespace LANVARIO.Map.Manager {
             }
             try {
                 lanvarioLegendTheme.Clear();
-                List<MapInfo.Mapping.Legends.CustomLegendFrameRow> CustomlLegendmar = new List<CustomLegendFrameRow>();
+                List<MapInfo.Mapping.Legends.CustomLegendFrameRow> legendRows = new List<CustomLegendFrameRow>();
                 List<string> count = new List<string>();
                 try {
 
@@ -941,9 +941,9 @@ namespace LANVARIO.Map.Manager {
                                             // catch ends the rows.
                                             AreaStyle areaStyle = ThemeManager.Instance.BranchMappingTheme.Bins[i].Style.AreaStyle;
                                             ((SimpleInterior)areaStyle.Interior).ForeColor = ThemeManager.Instance.colorForBankIndividualTheme[key];
-                                            customLegendRows = new CustomLegendFrameRow(new CompositeStyle(areaStyle), "");
+                                            legendRow = new CustomLegendFrameRow(new CompositeStyle(areaStyle), "");
                                             if (!binTypeValues) {
-                                                customLegendRows.Text = key.TrimEnd(Array.Empty<char>());
+                                                legendRow.Text = key.TrimEnd(Array.Empty<char>());
                                             }
                                             else {
                                                 if (ThemeManager.Instance.branchBankType != null && ThemeManager.Instance.branchBankType.Count > 0) {
@@ -954,13 +954,13 @@ namespace LANVARIO.Map.Manager {
                                                         // A code that is not numeric throws and ends the
                                                         // rows.
                                                         if (Convert.ToInt16(key.Substring(key.IndexOf(":") + 1).TrimEnd(Array.Empty<char>())) == branchcolitem.DISPLAY) {
-                                                            customLegendRows.Text = branchcolitem.VALUE;
+                                                            legendRow.Text = branchcolitem.VALUE;
                                                             break;
                                                         }
                                                     }
                                                 }
                                             }
-                                            CustomlLegendmar.Add(customLegendRows);
+                                            legendRows.Add(legendRow);
                                             i++;
                                         }
                                     }
@@ -978,21 +978,21 @@ namespace LANVARIO.Map.Manager {
                                         break;
                                     }
                                     if (ThemeManager.Instance.BranchMappingTheme.Bins[a].Value.ToString().Length > 0) {
-                                        customLegendRows = new CustomLegendFrameRow(new CompositeStyle(ThemeManager.Instance.BranchMappingTheme.Bins[a].Style.AreaStyle), "");
+                                        legendRow = new CustomLegendFrameRow(new CompositeStyle(ThemeManager.Instance.BranchMappingTheme.Bins[a].Style.AreaStyle), "");
                                         if (!binTypeValues) {
-                                            customLegendRows.Text = ThemeManager.Instance.BranchMappingTheme.Bins[a].Value.ToString().TrimEnd(Array.Empty<char>());
+                                            legendRow.Text = ThemeManager.Instance.BranchMappingTheme.Bins[a].Value.ToString().TrimEnd(Array.Empty<char>());
                                         }
                                         else {
                                             if (ThemeManager.Instance.branchBankType != null && ThemeManager.Instance.branchBankType.Count > 0) {
                                                 foreach (BranchColumnByValue branchcolitem in ThemeManager.Instance.branchBankType) {
                                                     if (Convert.ToInt16(ThemeManager.Instance.BranchMappingTheme.Bins[a].Value.ToString().TrimEnd(Array.Empty<char>())) == branchcolitem.DISPLAY) {
-                                                        customLegendRows.Text = branchcolitem.VALUE;
+                                                        legendRow.Text = branchcolitem.VALUE;
                                                         break;
                                                     }
                                                 }
                                             }
                                         }
-                                        CustomlLegendmar.Add(customLegendRows);
+                                        legendRows.Add(legendRow);
                                         i = a + 1;
                                     }
                                 }
@@ -1008,9 +1008,9 @@ namespace LANVARIO.Map.Manager {
                                     AreaStyle areaStyle1 = new AreaStyle();
                                     AreaStyle areaStyle = ThemeManager.Instance.BranchMappingTheme.Bins[i].Style.AreaStyle;
                                     ((SimpleInterior)areaStyle.Interior).ForeColor = ((BasePointStyle)ThemeManager.Instance.BMWDisplayRestBranchStyle.Clone()).Color;
-                                    customLegendRows = new CustomLegendFrameRow(new CompositeStyle(areaStyle), "");
-                                    customLegendRows.Text = "All Others";
-                                    CustomlLegendmar.Add(customLegendRows);
+                                    legendRow = new CustomLegendFrameRow(new CompositeStyle(areaStyle), "");
+                                    legendRow.Text = "All Others";
+                                    legendRows.Add(legendRow);
                                 }
                             }
                         }
@@ -1025,9 +1025,9 @@ namespace LANVARIO.Map.Manager {
                                 areaStyle = ThemeManager.Instance.BranchMappingTheme.Bins[0].Style.AreaStyle;
                             }
                             ((SimpleInterior)areaStyle.Interior).ForeColor = ((BasePointStyle)ThemeManager.Instance.defaultBranchPointStyleToApply.Clone()).Color;
-                            customLegendRows = new CustomLegendFrameRow(new CompositeStyle(areaStyle), "");
-                            customLegendRows.Text = "Default Color";
-                            CustomlLegendmar.Add(customLegendRows);
+                            legendRow = new CustomLegendFrameRow(new CompositeStyle(areaStyle), "");
+                            legendRow.Text = "Default Color";
+                            legendRows.Add(legendRow);
                             // In "Default" mode, All Others also needs a non-empty colour map and
                             // boolDisplayRest to be set.
                             if (ThemeManager.Instance.colorForBankIndividualTheme != null && ThemeManager.Instance.colorForBankIndividualTheme.Count > 0) {
@@ -1036,9 +1036,9 @@ namespace LANVARIO.Map.Manager {
                                         areaStyle = new AreaStyle();
                                         areaStyle = ThemeManager.Instance.BranchMappingTheme.Bins[0].Style.AreaStyle;
                                         ((SimpleInterior)areaStyle.Interior).ForeColor = ((BasePointStyle)ThemeManager.Instance.BMWDisplayRestBranchStyle.Clone()).Color;
-                                        customLegendRows = new CustomLegendFrameRow(new CompositeStyle(areaStyle), "");
-                                        customLegendRows.Text = "All Others";
-                                        CustomlLegendmar.Add(customLegendRows);
+                                        legendRow = new CustomLegendFrameRow(new CompositeStyle(areaStyle), "");
+                                        legendRow.Text = "All Others";
+                                        legendRows.Add(legendRow);
                                     }
                                 }
                             }
@@ -1050,11 +1050,11 @@ namespace LANVARIO.Map.Manager {
                 fontTemp.TextDecoration = TextDecoration.Underline;
                 Font frameTitleFont = new Font("Arial", 9);
                 Font frameSubTitleFont = new Font("Arial", 9);
-                if (CustomlLegendmar.Count > 0) {
+                if (legendRows.Count > 0) {
                     // This alias differs from the LANVARIOLegendControl variant's
                     // "BranchMappingMapTheme_Legend_Alias", so each builder replaces only its own
                     // frame.
-                    LegendFrame templegengframe = LegendFrameFactory.CreateCustomLegendFrame("BranchMappingTheme", "BranchMappingTheme_Legend_Alias", CustomlLegendmar.ToArray());
+                    LegendFrame legendFrame = LegendFrameFactory.CreateCustomLegendFrame("BranchMappingTheme", "BranchMappingTheme_Legend_Alias", legendRows.ToArray());
 
                     for (int i = 0; i < legend.Frames.Count; i++) {
                         if (legend.Frames[i].Alias == "BranchMappingTheme_Legend_Alias") {
@@ -1062,25 +1062,25 @@ namespace LANVARIO.Map.Manager {
                             break;
                         }
                     }
-                    legend.Frames.Insert(legend.Frames.Count, templegengframe);
+                    legend.Frames.Insert(legend.Frames.Count, legendFrame);
                     // The title and subtitle are set only when a branch theme exists, so a
                     // default-mode legend without a theme has rows but no title.
                     if (ThemeManager.Instance.BranchMappingTheme != null) {
-                        templegengframe.Title = "Branches";
-                        templegengframe.TitleStyle = fontTemp;
+                        legendFrame.Title = "Branches";
+                        legendFrame.TitleStyle = fontTemp;
                         // With colorByBranchTextforLegend "Type", the subtitle reads "Color by
                         // Type".
-                        templegengframe.SubTitle = "Color by " + ThemeManager.Instance.colorByBranchTextforLegend;
+                        legendFrame.SubTitle = "Color by " + ThemeManager.Instance.colorByBranchTextforLegend;
                     }
-                    templegengframe.SubTitleStyle = frameSubTitleFont;
-                    templegengframe.RowTextStyle = frameTitleFont;
+                    legendFrame.SubTitleStyle = frameSubTitleFont;
+                    legendFrame.RowTextStyle = frameTitleFont;
                     Point pt = new Point(0, 0);
-                    Image legendImage = new Bitmap(templegengframe.Width, templegengframe.Height);
+                    Image legendImage = new Bitmap(legendFrame.Width, legendFrame.Height);
                     Graphics g = Graphics.FromImage(legendImage);
                     Rectangle rect = new Rectangle();
-                    rect.Width = templegengframe.Width;
-                    rect.Height = templegengframe.Height;
-                    templegengframe.Draw(g, rect, pt);
+                    rect.Width = legendFrame.Width;
+                    rect.Height = legendFrame.Height;
+                    legendFrame.Draw(g, rect, pt);
                     // Unlike the LANVARIOLegendControl variant, this one does not record the frame
                     // in legendframe and does not set rowFont.
                     lanvarioLegendTheme.Add(new LanvarioSideLegendItem(legendImage, string.Empty));
@@ -1101,13 +1101,13 @@ namespace LANVARIO.Map.Manager {
         /// leaves no rows, and the method returns false.
         /// </summary>
         public bool CreateBranchGraduatedMapLegend(LanvarioSideLegendControl lanvarioLegendTheme, MapInfo.Mapping.Legends.Legend legend) {
-            MapInfo.Mapping.Legends.CustomLegendFrameRow customLegendRows = null;
+            MapInfo.Mapping.Legends.CustomLegendFrameRow legendRow = null;
             if (ThemeManager.Instance.BranchMappingTheme == null || !ThemeManager.Instance.showGraduatedSymbol) {
                 return false;
             }
             try {
                 lanvarioLegendTheme.Clear();
-                List<MapInfo.Mapping.Legends.CustomLegendFrameRow> CustomlLegendmar = new List<CustomLegendFrameRow>();
+                List<MapInfo.Mapping.Legends.CustomLegendFrameRow> legendRows = new List<CustomLegendFrameRow>();
                 List<string> count = new List<string>();
                 try {
 
@@ -1117,23 +1117,23 @@ namespace LANVARIO.Map.Manager {
                         (flayer.Alias != "User Defined Features")) {
                         // Bins are read from last to first, so the highest bin is the top row.
                         for (int a = ThemeManager.Instance.BranchMappingRangedTheme.Bins.Count - 1; a >= 0; a--) {
-                            CompositeStyle mystylemar = new CompositeStyle();
+                            CompositeStyle rowStyle = new CompositeStyle();
                             // Every row starts as a clone of the default branch symbol with the
                             // bin's point size, so the rows differ only in symbol size.
-                            mystylemar.SymbolStyle = ((Style)ThemeManager.Instance.defaultBranchPointStyle).Clone() as BasePointStyle;
-                            mystylemar.SymbolStyle.PointSize = ThemeManager.Instance.BranchMappingRangedTheme.Bins[a].Style.SymbolStyle.PointSize;
-                            mystylemar.AreaStyle = null;
-                            mystylemar.LineStyle = null;
-                            mystylemar.GridStyle = null;
-                            mystylemar.RasterStyle = null;
-                            mystylemar.TextStyle = null;
-                            mystylemar.SymbolStyle.Color = Color.Transparent; //since it is overriding the color of rep legend item
-                            customLegendRows = new CustomLegendFrameRow(mystylemar, "");
+                            rowStyle.SymbolStyle = ((Style)ThemeManager.Instance.defaultBranchPointStyle).Clone() as BasePointStyle;
+                            rowStyle.SymbolStyle.PointSize = ThemeManager.Instance.BranchMappingRangedTheme.Bins[a].Style.SymbolStyle.PointSize;
+                            rowStyle.AreaStyle = null;
+                            rowStyle.LineStyle = null;
+                            rowStyle.GridStyle = null;
+                            rowStyle.RasterStyle = null;
+                            rowStyle.TextStyle = null;
+                            rowStyle.SymbolStyle.Color = Color.Transparent; //since it is overriding the color of rep legend item
+                            legendRow = new CustomLegendFrameRow(rowStyle, "");
                             // Min and Max go through Convert.ToInt64, which rounds half to even.
                             // For example, Min 999.5 and Max 2500.5 with 7 records give "1000 to
                             // 2500  (7)".
-                            customLegendRows.Text = Convert.ToInt64(ThemeManager.Instance.BranchMappingRangedTheme.Bins[a].Min).ToString() + " to " + Convert.ToInt64(ThemeManager.Instance.BranchMappingRangedTheme.Bins[a].Max).ToString() + "  (" + ThemeManager.Instance.BranchMappingRangedTheme.Bins[a].RecordCount.ToString() + ")";
-                            CustomlLegendmar.Add(customLegendRows);
+                            legendRow.Text = Convert.ToInt64(ThemeManager.Instance.BranchMappingRangedTheme.Bins[a].Min).ToString() + " to " + Convert.ToInt64(ThemeManager.Instance.BranchMappingRangedTheme.Bins[a].Max).ToString() + "  (" + ThemeManager.Instance.BranchMappingRangedTheme.Bins[a].RecordCount.ToString() + ")";
+                            legendRows.Add(legendRow);
                         }
                     }
                 }
@@ -1142,8 +1142,8 @@ namespace LANVARIO.Map.Manager {
                 fontTemp.TextDecoration = TextDecoration.Underline;
                 Font frameTitleFont = new Font("Arial", 9);
                 Font frameSubTitleFont = new Font("Arial", 9);
-                if (CustomlLegendmar.Count > 0) {
-                    LegendFrame templegengframe = LegendFrameFactory.CreateCustomLegendFrame("BranchMappingGraduatedTheme", "BranchMappingGraduatedTheme_Legend_Alias", CustomlLegendmar.ToArray());
+                if (legendRows.Count > 0) {
+                    LegendFrame legendFrame = LegendFrameFactory.CreateCustomLegendFrame("BranchMappingGraduatedTheme", "BranchMappingGraduatedTheme_Legend_Alias", legendRows.ToArray());
 
                     for (int i = 0; i < legend.Frames.Count; i++) {
                         if (legend.Frames[i].Alias == "BranchMappingGraduatedTheme_Legend_Alias") {
@@ -1151,21 +1151,21 @@ namespace LANVARIO.Map.Manager {
                             break;
                         }
                     }
-                    legend.Frames.Insert(legend.Frames.Count, templegengframe);
+                    legend.Frames.Insert(legend.Frames.Count, legendFrame);
                     if (ThemeManager.Instance.BranchMappingRangedTheme != null) {
-                        templegengframe.Title = "Branches by Deposit";
-                        templegengframe.TitleStyle = fontTemp;
-                        templegengframe.SubTitle = "by Size";
+                        legendFrame.Title = "Branches by Deposit";
+                        legendFrame.TitleStyle = fontTemp;
+                        legendFrame.SubTitle = "by Size";
                     }
-                    templegengframe.SubTitleStyle = frameSubTitleFont;
-                    templegengframe.RowTextStyle = frameTitleFont;
+                    legendFrame.SubTitleStyle = frameSubTitleFont;
+                    legendFrame.RowTextStyle = frameTitleFont;
                     Point pt = new Point(0, 0);
-                    Image legendImage = new Bitmap(templegengframe.Width, templegengframe.Height);
+                    Image legendImage = new Bitmap(legendFrame.Width, legendFrame.Height);
                     Graphics g = Graphics.FromImage(legendImage);
                     Rectangle rect = new Rectangle();
-                    rect.Width = templegengframe.Width;
-                    rect.Height = templegengframe.Height;
-                    templegengframe.Draw(g, rect, pt);
+                    rect.Width = legendFrame.Width;
+                    rect.Height = legendFrame.Height;
+                    legendFrame.Draw(g, rect, pt);
                     lanvarioLegendTheme.Add(new LanvarioSideLegendItem(legendImage, string.Empty));
                     return true;
                 }
@@ -1184,7 +1184,7 @@ namespace LANVARIO.Map.Manager {
         /// control.
         /// </summary>
         public bool CreateBranchMapLegend(LANVARIOLegendControl lanvarioLegendTheme, MapInfo.Mapping.Legends.Legend legend) {
-            MapInfo.Mapping.Legends.CustomLegendFrameRow customLegendRows = null;
+            MapInfo.Mapping.Legends.CustomLegendFrameRow legendRow = null;
             IndividualValueTheme BranchMappingTheme = ThemeManager.Instance.BranchMappingTheme;
             List<string> keyList = new List<string>();
             if (BranchMappingTheme == null && ThemeManager.Instance.colorByValue != "Default") {
@@ -1192,7 +1192,7 @@ namespace LANVARIO.Map.Manager {
             }
             try {
                 lanvarioLegendTheme.Clear();
-                List<MapInfo.Mapping.Legends.CustomLegendFrameRow> CustomlLegendmar = new List<CustomLegendFrameRow>();
+                List<MapInfo.Mapping.Legends.CustomLegendFrameRow> legendRows = new List<CustomLegendFrameRow>();
                 List<string> count = new List<string>();
                 try {
 
@@ -1222,21 +1222,21 @@ namespace LANVARIO.Map.Manager {
                                             AreaStyle areaStyle1 = new AreaStyle();
                                             AreaStyle areaStyle = ThemeManager.Instance.BranchMappingTheme.Bins[i].Style.AreaStyle;
                                             ((SimpleInterior)areaStyle.Interior).ForeColor = ThemeManager.Instance.colorForBankIndividualTheme[key];
-                                            customLegendRows = new CustomLegendFrameRow(new CompositeStyle(areaStyle), "");
+                                            legendRow = new CustomLegendFrameRow(new CompositeStyle(areaStyle), "");
                                             if (!binTypeValues) {
-                                                customLegendRows.Text = key.TrimEnd(Array.Empty<char>());
+                                                legendRow.Text = key.TrimEnd(Array.Empty<char>());
                                             }
                                             else {
                                                 if (ThemeManager.Instance.branchBankType != null && ThemeManager.Instance.branchBankType.Count > 0) {
                                                     foreach (BranchColumnByValue branchcolitem in ThemeManager.Instance.branchBankType) {
                                                         if (Convert.ToInt16(key.Substring(key.IndexOf(":") + 1).TrimEnd(Array.Empty<char>())) == branchcolitem.DISPLAY) {
-                                                            customLegendRows.Text = branchcolitem.VALUE;
+                                                            legendRow.Text = branchcolitem.VALUE;
                                                             break;
                                                         }
                                                     }
                                                 }
                                             }
-                                            CustomlLegendmar.Add(customLegendRows);
+                                            legendRows.Add(legendRow);
                                             i++;
                                         }
                                     }
@@ -1251,21 +1251,21 @@ namespace LANVARIO.Map.Manager {
                                         break;
                                     }
                                     if (ThemeManager.Instance.BranchMappingTheme.Bins[a].Value.ToString().Length > 0) {
-                                        customLegendRows = new CustomLegendFrameRow(new CompositeStyle(ThemeManager.Instance.BranchMappingTheme.Bins[a].Style.AreaStyle), "");
+                                        legendRow = new CustomLegendFrameRow(new CompositeStyle(ThemeManager.Instance.BranchMappingTheme.Bins[a].Style.AreaStyle), "");
                                         if (!binTypeValues) {
-                                            customLegendRows.Text = ThemeManager.Instance.BranchMappingTheme.Bins[a].Value.ToString().TrimEnd(Array.Empty<char>());
+                                            legendRow.Text = ThemeManager.Instance.BranchMappingTheme.Bins[a].Value.ToString().TrimEnd(Array.Empty<char>());
                                         }
                                         else {
                                             if (ThemeManager.Instance.branchBankType != null && ThemeManager.Instance.branchBankType.Count > 0) {
                                                 foreach (BranchColumnByValue branchcolitem in ThemeManager.Instance.branchBankType) {
                                                     if (Convert.ToInt16(ThemeManager.Instance.BranchMappingTheme.Bins[a].Value.ToString().TrimEnd(Array.Empty<char>())) == branchcolitem.DISPLAY) {
-                                                        customLegendRows.Text = branchcolitem.VALUE;
+                                                        legendRow.Text = branchcolitem.VALUE;
                                                         break;
                                                     }
                                                 }
                                             }
                                         }
-                                        CustomlLegendmar.Add(customLegendRows);
+                                        legendRows.Add(legendRow);
                                         i = a + 1;
                                     }
                                 }
@@ -1275,9 +1275,9 @@ namespace LANVARIO.Map.Manager {
                                     AreaStyle areaStyle1 = new AreaStyle();
                                     AreaStyle areaStyle = ThemeManager.Instance.BranchMappingTheme.Bins[i].Style.AreaStyle;
                                     ((SimpleInterior)areaStyle.Interior).ForeColor = ((BasePointStyle)ThemeManager.Instance.BMWDisplayRestBranchStyle.Clone()).Color;
-                                    customLegendRows = new CustomLegendFrameRow(new CompositeStyle(areaStyle), "");
-                                    customLegendRows.Text = "All Others";
-                                    CustomlLegendmar.Add(customLegendRows);
+                                    legendRow = new CustomLegendFrameRow(new CompositeStyle(areaStyle), "");
+                                    legendRow.Text = "All Others";
+                                    legendRows.Add(legendRow);
                                 }
                             }
                         }
@@ -1287,18 +1287,18 @@ namespace LANVARIO.Map.Manager {
                                 areaStyle = ThemeManager.Instance.BranchMappingTheme.Bins[0].Style.AreaStyle;
                             }
                             ((SimpleInterior)areaStyle.Interior).ForeColor = ((BasePointStyle)ThemeManager.Instance.defaultBranchPointStyleToApply.Clone()).Color;
-                            customLegendRows = new CustomLegendFrameRow(new CompositeStyle(areaStyle), "");
-                            customLegendRows.Text = "Default Color";
-                            CustomlLegendmar.Add(customLegendRows);
+                            legendRow = new CustomLegendFrameRow(new CompositeStyle(areaStyle), "");
+                            legendRow.Text = "Default Color";
+                            legendRows.Add(legendRow);
                             if (ThemeManager.Instance.colorForBankIndividualTheme != null && ThemeManager.Instance.colorForBankIndividualTheme.Count > 0) {
                                 if (ThemeManager.Instance.boolDisplayRest) {
                                     if (ThemeManager.Instance.maxNoOfIndividualCountInBMW < ThemeManager.Instance.BranchMappingTheme.Bins.Count || (ThemeManager.Instance.colorForBankIndividualTheme != null && ThemeManager.Instance.colorForBankIndividualTheme.Count < ThemeManager.Instance.BranchMappingTheme.Bins.Count)) {
                                         areaStyle = new AreaStyle();
                                         areaStyle = ThemeManager.Instance.BranchMappingTheme.Bins[0].Style.AreaStyle;
                                         ((SimpleInterior)areaStyle.Interior).ForeColor = ((BasePointStyle)ThemeManager.Instance.BMWDisplayRestBranchStyle.Clone()).Color;
-                                        customLegendRows = new CustomLegendFrameRow(new CompositeStyle(areaStyle), "");
-                                        customLegendRows.Text = "All Others";
-                                        CustomlLegendmar.Add(customLegendRows);
+                                        legendRow = new CustomLegendFrameRow(new CompositeStyle(areaStyle), "");
+                                        legendRow.Text = "All Others";
+                                        legendRows.Add(legendRow);
                                     }
                                 }
                             }
@@ -1310,8 +1310,8 @@ namespace LANVARIO.Map.Manager {
                 fontTemp.TextDecoration = TextDecoration.Underline;
                 Font frameTitleFont = new Font("Arial", 9);
                 Font frameSubTitleFont = new Font("Arial", 9);
-                if (CustomlLegendmar.Count > 0) {
-                    LegendFrame templegengframe = LegendFrameFactory.CreateCustomLegendFrame("BranchMappingMapTheme", "BranchMappingMapTheme_Legend_Alias", CustomlLegendmar.ToArray());
+                if (legendRows.Count > 0) {
+                    LegendFrame legendFrame = LegendFrameFactory.CreateCustomLegendFrame("BranchMappingMapTheme", "BranchMappingMapTheme_Legend_Alias", legendRows.ToArray());
 
                     for (int i = 0; i < legend.Frames.Count; i++) {
                         if (legend.Frames[i].Alias == "BranchMappingMapTheme_Legend_Alias") {
@@ -1319,24 +1319,24 @@ namespace LANVARIO.Map.Manager {
                             break;
                         }
                     }
-                    legend.Frames.Insert(legend.Frames.Count, templegengframe);
+                    legend.Frames.Insert(legend.Frames.Count, legendFrame);
                     if (ThemeManager.Instance.BranchMappingTheme != null) {
-                        templegengframe.Title = "Branches";
-                        templegengframe.TitleStyle = fontTemp;
-                        templegengframe.SubTitle = "Color by " + ThemeManager.Instance.colorByBranchTextforLegend;
+                        legendFrame.Title = "Branches";
+                        legendFrame.TitleStyle = fontTemp;
+                        legendFrame.SubTitle = "Color by " + ThemeManager.Instance.colorByBranchTextforLegend;
                     }
-                    templegengframe.SubTitleStyle = frameSubTitleFont;
-                    templegengframe.RowTextStyle = frameTitleFont;
+                    legendFrame.SubTitleStyle = frameSubTitleFont;
+                    legendFrame.RowTextStyle = frameTitleFont;
                     // Besides the image, the control receives the frame and its 9-point row font.
-                    lanvarioLegendTheme.legendframe.Add(templegengframe);
+                    lanvarioLegendTheme.legendframe.Add(legendFrame);
                     lanvarioLegendTheme.rowFont = frameTitleFont;
                     Point pt = new Point(0, 0);
-                    Image legendImage = new Bitmap(templegengframe.Width, templegengframe.Height);
+                    Image legendImage = new Bitmap(legendFrame.Width, legendFrame.Height);
                     Graphics g = Graphics.FromImage(legendImage);
                     Rectangle rect = new Rectangle();
-                    rect.Width = templegengframe.Width;
-                    rect.Height = templegengframe.Height;
-                    templegengframe.Draw(g, rect, pt);
+                    rect.Width = legendFrame.Width;
+                    rect.Height = legendFrame.Height;
+                    legendFrame.Draw(g, rect, pt);
                     lanvarioLegendTheme.Add(new LanvarioSideLegendItem(legendImage, string.Empty));
                     return true;
                 }
@@ -1354,13 +1354,13 @@ namespace LANVARIO.Map.Manager {
         /// unrounded Min and Max values, and the frame and row font are recorded in the control.
         /// </summary>
         public bool CreateBranchGraduatedMapLegend(LANVARIOLegendControl lanvarioLegendTheme, MapInfo.Mapping.Legends.Legend legend) {
-            MapInfo.Mapping.Legends.CustomLegendFrameRow customLegendRows = null;
+            MapInfo.Mapping.Legends.CustomLegendFrameRow legendRow = null;
             if (ThemeManager.Instance.BranchMappingTheme == null || !ThemeManager.Instance.showGraduatedSymbol) {
                 return false;
             }
             try {
                 lanvarioLegendTheme.Clear();
-                List<MapInfo.Mapping.Legends.CustomLegendFrameRow> CustomlLegendmar = new List<CustomLegendFrameRow>();
+                List<MapInfo.Mapping.Legends.CustomLegendFrameRow> legendRows = new List<CustomLegendFrameRow>();
                 List<string> count = new List<string>();
                 try {
 
@@ -1378,12 +1378,12 @@ namespace LANVARIO.Map.Manager {
                             mystyle.RasterStyle = null;
                             mystyle.TextStyle = null;
                             mystyle.SymbolStyle.Color = Color.Transparent; //since it is overriding the color of rep legend item
-                            customLegendRows = new CustomLegendFrameRow(mystyle, "");
+                            legendRow = new CustomLegendFrameRow(mystyle, "");
                             // Here Min and Max are printed as raw doubles, so a Min of 1000.5
                             // shows as "1000.5". The side-panel variant prints whole numbers
                             // instead.
-                            customLegendRows.Text = ThemeManager.Instance.BranchMappingRangedTheme.Bins[a].Min.ToString() + " to " + ThemeManager.Instance.BranchMappingRangedTheme.Bins[a].Max.ToString() + "  (" + ThemeManager.Instance.BranchMappingRangedTheme.Bins[a].RecordCount.ToString() + ")";
-                            CustomlLegendmar.Add(customLegendRows);
+                            legendRow.Text = ThemeManager.Instance.BranchMappingRangedTheme.Bins[a].Min.ToString() + " to " + ThemeManager.Instance.BranchMappingRangedTheme.Bins[a].Max.ToString() + "  (" + ThemeManager.Instance.BranchMappingRangedTheme.Bins[a].RecordCount.ToString() + ")";
+                            legendRows.Add(legendRow);
                         }
                     }
                 }
@@ -1392,8 +1392,8 @@ namespace LANVARIO.Map.Manager {
                 fontTemp.TextDecoration = TextDecoration.Underline;
                 Font frameTitleFont = new Font("Arial", 9);
                 Font frameSubTitleFont = new Font("Arial", 9);
-                if (CustomlLegendmar.Count > 0) {
-                    LegendFrame templegengframe = LegendFrameFactory.CreateCustomLegendFrame("BranchMappingGraduatedTheme", "BranchMappingGraduatedTheme_Legend_Alias", CustomlLegendmar.ToArray());
+                if (legendRows.Count > 0) {
+                    LegendFrame legendFrame = LegendFrameFactory.CreateCustomLegendFrame("BranchMappingGraduatedTheme", "BranchMappingGraduatedTheme_Legend_Alias", legendRows.ToArray());
 
                     for (int i = 0; i < legend.Frames.Count; i++) {
                         if (legend.Frames[i].Alias == "BranchMappingGraduatedTheme_Legend_Alias") {
@@ -1401,23 +1401,23 @@ namespace LANVARIO.Map.Manager {
                             break;
                         }
                     }
-                    legend.Frames.Insert(legend.Frames.Count, templegengframe);
+                    legend.Frames.Insert(legend.Frames.Count, legendFrame);
                     if (ThemeManager.Instance.BranchMappingRangedTheme != null) {
-                        templegengframe.Title = "Branches by Deposit";
-                        templegengframe.TitleStyle = fontTemp;
-                        templegengframe.SubTitle = "by Size";
+                        legendFrame.Title = "Branches by Deposit";
+                        legendFrame.TitleStyle = fontTemp;
+                        legendFrame.SubTitle = "by Size";
                     }
-                    templegengframe.SubTitleStyle = frameSubTitleFont;
-                    templegengframe.RowTextStyle = frameTitleFont;
-                    lanvarioLegendTheme.legendframe.Add(templegengframe);
+                    legendFrame.SubTitleStyle = frameSubTitleFont;
+                    legendFrame.RowTextStyle = frameTitleFont;
+                    lanvarioLegendTheme.legendframe.Add(legendFrame);
                     lanvarioLegendTheme.rowFont = frameTitleFont;
                     Point pt = new Point(0, 0);
-                    Image legendImage = new Bitmap(templegengframe.Width, templegengframe.Height);
+                    Image legendImage = new Bitmap(legendFrame.Width, legendFrame.Height);
                     Graphics g = Graphics.FromImage(legendImage);
                     Rectangle rect = new Rectangle();
-                    rect.Width = templegengframe.Width;
-                    rect.Height = templegengframe.Height;
-                    templegengframe.Draw(g, rect, pt);
+                    rect.Width = legendFrame.Width;
+                    rect.Height = legendFrame.Height;
+                    legendFrame.Draw(g, rect, pt);
                     lanvarioLegendTheme.Add(new LanvarioSideLegendItem(legendImage, string.Empty));
                     return true;
                 }

@@ -240,7 +240,7 @@ namespace LANVARIO.Map.Manager
                         // 6 and five bins, sizes are 6, 10, 14, 18 and 22. Their colour is
                         // transparent, so the ranged theme adds only size and the individual theme
                         // supplies colour.
-                        double pointSizeForInsll = Instance.defaultBranchPointStyle.PointSize;
+                        double binPointSize = Instance.defaultBranchPointStyle.PointSize;
                         bool addedGraduatedTheme = false;
                         // "Default" and "Type" both bin on the "Name" column. Any other value is
                         // used as the column name itself.
@@ -292,8 +292,8 @@ namespace LANVARIO.Map.Manager
                                     {
                                         _pointRangeTheme.Bins[BinCtrPoint].Style.SymbolStyle = Instance.defaultBranchPointStyleToApply.Clone() as BasePointStyle;
                                         _pointRangeTheme.Bins[BinCtrPoint].Style.SymbolStyle.Color = System.Drawing.Color.Transparent;
-                                        _pointRangeTheme.Bins[BinCtrPoint].Style.SymbolStyle.PointSize = pointSizeForInsll;
-                                        pointSizeForInsll = pointSizeForInsll + 4;
+                                        _pointRangeTheme.Bins[BinCtrPoint].Style.SymbolStyle.PointSize = binPointSize;
+                                        binPointSize = binPointSize + 4;
                                     }
                                     _pointRangeTheme.SpreadBy = SpreadByPart.SymbolSize;
                                     _pointRangeTheme.SizeSpreadBy = SizeSpreadMethod.Symbol;
@@ -421,8 +421,8 @@ namespace LANVARIO.Map.Manager
                                         {
                                             _pointRangeTheme.Bins[BinCtrPoint].Style.SymbolStyle = Instance.defaultBranchPointStyleToApply.Clone() as BasePointStyle;
                                             _pointRangeTheme.Bins[BinCtrPoint].Style.SymbolStyle.Color = System.Drawing.Color.Transparent;
-                                            _pointRangeTheme.Bins[BinCtrPoint].Style.SymbolStyle.PointSize = pointSizeForInsll;
-                                            pointSizeForInsll = pointSizeForInsll + 4;
+                                            _pointRangeTheme.Bins[BinCtrPoint].Style.SymbolStyle.PointSize = binPointSize;
+                                            binPointSize = binPointSize + 4;
                                         }
                                         _pointRangeTheme.SpreadBy = SpreadByPart.SymbolSize;
                                         _pointRangeTheme.SizeSpreadBy = SizeSpreadMethod.Symbol;
@@ -454,8 +454,8 @@ namespace LANVARIO.Map.Manager
                                         {
                                             _pointRangeTheme.Bins[BinCtrPoint].Style.SymbolStyle = rest.Clone() as BasePointStyle;
                                             _pointRangeTheme.Bins[BinCtrPoint].Style.SymbolStyle.Color = System.Drawing.Color.Transparent;
-                                            _pointRangeTheme.Bins[BinCtrPoint].Style.SymbolStyle.PointSize = pointSizeForInsll;
-                                            pointSizeForInsll = pointSizeForInsll + 4;
+                                            _pointRangeTheme.Bins[BinCtrPoint].Style.SymbolStyle.PointSize = binPointSize;
+                                            binPointSize = binPointSize + 4;
                                         }
                                         _pointRangeTheme.SpreadBy = SpreadByPart.SymbolSize;
                                         _pointRangeTheme.SizeSpreadBy = SizeSpreadMethod.Symbol;

@@ -186,13 +186,13 @@ namespace LANVARIO.Map.Manager
                 // Closes any earlier staging table first, because the new one is opened under the
                 // same fixed alias.
                 Session.Current.Catalog.CloseTable("adoDataTable");
-                TableInfoAdoNet mapinfotbleinfo1 = new TableInfoAdoNet("adoDataTable");
-                mapinfotbleinfo1.ReadOnly = false;
+                TableInfoAdoNet adoTableInfo = new TableInfoAdoNet("adoDataTable");
+                adoTableInfo.ReadOnly = false;
                 // The table must provide the columns Name, LON, LAT, STATE, MSA, COUNTY,
                 // CENSUSTRAC and TRCT_INCM_CATG, which the insert below reads.
-                mapinfotbleinfo1.DataTable = dtfilterData;
+                adoTableInfo.DataTable = dtfilterData;
 
-                Session.Current.Catalog.OpenTable(mapinfotbleinfo1);
+                Session.Current.Catalog.OpenTable(adoTableInfo);
                 MIConnection connection = new MIConnection();
                 connection.Open();
                 MICommand updaterow = connection.CreateCommand();
@@ -200,9 +200,9 @@ namespace LANVARIO.Map.Manager
                 // trimmed Name fills both Name and ToolTip, and every row gets the same symbol
                 // style.
                 updaterow.CommandText = "Insert into " + mitable.Alias + "(Name,ToolTip,obj,STATE,MSA,COUNTY,CENSUSTRAC,TRCT_INCM_CATG,MI_Style) " +
-                "  Select TRIM(" + mapinfotbleinfo1.Alias + ".Name) as Name,TRIM(" + mapinfotbleinfo1.Alias + ".Name) as ToolTip,MI_Point (" + mapinfotbleinfo1.Alias + ".LON," + mapinfotbleinfo1.Alias + ".LAT,'" + ((FeatureViewer)Instance.MapControl.Map.Map).GetDisplayCoordSys() + "') Obj," +
-                mapinfotbleinfo1.Alias + ".STATE" + "," + mapinfotbleinfo1.Alias + ".MSA" + "," + mapinfotbleinfo1.Alias + ".COUNTY" + "," + mapinfotbleinfo1.Alias + ".CENSUSTRAC" + "," + mapinfotbleinfo1.Alias + ".TRCT_INCM_CATG" + ",@MIStyle  " +
-                "  from " + mapinfotbleinfo1.Alias;
+                "  Select TRIM(" + adoTableInfo.Alias + ".Name) as Name,TRIM(" + adoTableInfo.Alias + ".Name) as ToolTip,MI_Point (" + adoTableInfo.Alias + ".LON," + adoTableInfo.Alias + ".LAT,'" + ((FeatureViewer)Instance.MapControl.Map.Map).GetDisplayCoordSys() + "') Obj," +
+                adoTableInfo.Alias + ".STATE" + "," + adoTableInfo.Alias + ".MSA" + "," + adoTableInfo.Alias + ".COUNTY" + "," + adoTableInfo.Alias + ".CENSUSTRAC" + "," + adoTableInfo.Alias + ".TRCT_INCM_CATG" + ",@MIStyle  " +
+                "  from " + adoTableInfo.Alias;
 
                 updaterow.Parameters.Add("@MIStyle", _symbolStyle);
                 updaterow.ExecuteNonQuery();

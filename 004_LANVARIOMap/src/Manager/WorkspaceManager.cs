@@ -1050,14 +1050,14 @@ namespace LANVARIO.Map.Manager
 				return;
 			}
 
-			LegacyStyle styleLymntSettings = layer.StyleSettings;
+			LegacyStyle styleSettings = layer.StyleSettings;
 			MapInfo.Styles.CompositeStyle style = null;
 			switch (layer.FeatureType)
 			{
 				case LegacyFeatureType.Symbol:
-					if (styleLymntSettings.SymbolSettings != null)
+					if (styleSettings.SymbolSettings != null)
 					{
-						MapInfo.Styles.BasePointStyle pointStyle = styleLymntSettings.SymbolSettings.GetSymbolStyle();
+						MapInfo.Styles.BasePointStyle pointStyle = styleSettings.SymbolSettings.GetSymbolStyle();
 						if (pointStyle != null)
 						{
 							style = new MapInfo.Styles.CompositeStyle(pointStyle);
@@ -1065,9 +1065,9 @@ namespace LANVARIO.Map.Manager
 					}
 					break;
 				case LegacyFeatureType.Line:
-					if (styleLymntSettings.LineSettings != null)
+					if (styleSettings.LineSettings != null)
 					{
-						MapInfo.Styles.BaseLineStyle lineStyle = styleLymntSettings.LineSettings.GetLineStyle();
+						MapInfo.Styles.BaseLineStyle lineStyle = styleSettings.LineSettings.GetLineStyle();
 						if (lineStyle != null)
 						{
 							style = new MapInfo.Styles.CompositeStyle(lineStyle);
@@ -1075,9 +1075,9 @@ namespace LANVARIO.Map.Manager
 					}
 					break;
 				case LegacyFeatureType.Region:
-					if (styleLymntSettings.RegionSettings != null)
+					if (styleSettings.RegionSettings != null)
 					{
-						MapInfo.Styles.AreaStyle areaStyle = styleLymntSettings.RegionSettings.GetAreaStyle();
+						MapInfo.Styles.AreaStyle areaStyle = styleSettings.RegionSettings.GetAreaStyle();
 						if (areaStyle != null)
 						{
 							style = new MapInfo.Styles.CompositeStyle(areaStyle);
@@ -1085,9 +1085,9 @@ namespace LANVARIO.Map.Manager
 					}
 					break;
 				case LegacyFeatureType.Text:
-					if (styleLymntSettings.TextSettings != null)
+					if (styleSettings.TextSettings != null)
 					{
-						MapInfo.Styles.TextStyle textStyle = styleLymntSettings.TextSettings.GetTextStyle();
+						MapInfo.Styles.TextStyle textStyle = styleSettings.TextSettings.GetTextStyle();
 						if (textStyle != null)
 						{
 							style = new MapInfo.Styles.CompositeStyle(textStyle);

@@ -489,7 +489,7 @@ namespace LANVARIO.Map.View
                 }
 
                 // Recursion starts at parent ID 0 for the current user.
-                DoBuildSavedMNapTree(rootNode, 0, MapState.CurrentUser.Id);
+                DoBuildSavedMapTree(rootNode, 0, MapState.CurrentUser.Id);
                 rootNode.Expand();
             }
             catch (Exception exp)
@@ -503,7 +503,7 @@ namespace LANVARIO.Map.View
         /// node stores the item ID in Name and its SavedMapType text in Tag. LoadSavedMap relies on
         /// both.
         /// </summary>
-        private void DoBuildSavedMNapTree(TreeNode root, int parentID, int userID)
+        private void DoBuildSavedMapTree(TreeNode root, int parentID, int userID)
         {
             TreeNode node;
             List<SavedMaps> savedMapList = _workspaceManager.GetSavedMapList(parentID, userID);
@@ -526,7 +526,7 @@ namespace LANVARIO.Map.View
                     node.SelectedImageIndex = 0;
                     node.Collapse();
                     //folders hold their own saved maps
-                    DoBuildSavedMNapTree(node, savedMap.ID, userID);
+                    DoBuildSavedMapTree(node, savedMap.ID, userID);
                 }
                 else if (savedMap.SavedMapType == SavedMapType.SavedMap)
                 {

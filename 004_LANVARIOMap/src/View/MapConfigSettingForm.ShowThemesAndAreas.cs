@@ -661,11 +661,11 @@ namespace LANVARIO.Map.View
                         else
                         {
                             //Remove Pie                        
-                            MapInfo.Data.Table thamenTable = Session.Current.Catalog.GetTable("LANVARIOTempPieLayer");
-                            if (thamenTable != null)
+                            MapInfo.Data.Table pieTable = Session.Current.Catalog.GetTable("LANVARIOTempPieLayer");
+                            if (pieTable != null)
                             {
                                 // Close the previously opened table.
-                                thamenTable.Close();
+                                pieTable.Close();
                             }
                         }
                     }
