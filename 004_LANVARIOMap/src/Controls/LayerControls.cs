@@ -571,14 +571,14 @@ namespace LANVARIO.Map.Controls
                     // Up is disabled at index 0, so newIndex is normally index - 1.
                     int newIndex = (index > 0) ? index - 1 : 0;
                     MoveItems(this.lstbxLayerList, index, newIndex);
-                    int iis = CloneMap.Layers.IndexOf(CloneMap.Layers[LookupTable[lstbxLayerList.SelectedItem.ToString()]]);
-                    if (iis > -1)
+                    int layerIndex = CloneMap.Layers.IndexOf(CloneMap.Layers[LookupTable[lstbxLayerList.SelectedItem.ToString()]]);
+                    if (layerIndex > -1)
                     {
                         // After the swap, newIndex + 1 holds the layer that was passed. For
                         // [A,B,C] with B selected, the list becomes [B,A,C] and the clone moves B
                         // to A's index. List order must match clone order for this to work.
-                        int newiis = CloneMap.Layers.IndexOf(CloneMap.Layers[LookupTable[lstbxLayerList.Items[newIndex + 1].ToString()]]);
-                        CloneMap.Layers.Move(iis, newiis);
+                        int newLayerIndex = CloneMap.Layers.IndexOf(CloneMap.Layers[LookupTable[lstbxLayerList.Items[newIndex + 1].ToString()]]);
+                        CloneMap.Layers.Move(layerIndex, newLayerIndex);
                     }
                 }
             }
