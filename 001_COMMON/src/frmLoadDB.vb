@@ -30,8 +30,8 @@ Public Class frmLoadDB
         ' Begin is enabled only here, after a file is picked, so sFilename holds a chosen path
         ' whenever Begin runs.
         If FileDialog.ShowDialog() <> DialogResult.Cancel Then
-            lblSelectedLocation.Text = FileDialog.FileName.ToString
-            sFilename = FileDialog.FileName.ToString
+            lblSelectedLocation.Text = FileDialog.FileName
+            sFilename = FileDialog.FileName
             btnBegin.Enabled = True
         End If
     End Sub

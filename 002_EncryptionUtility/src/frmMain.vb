@@ -63,7 +63,7 @@ Public Class frmMain
 
         ' The year is compared as four-character text. For four digits this orders the same as the
         ' numeric value.
-        If checkLine.ToString.Substring(25, 4) < "2008" Or checkLine.ToString.Substring(25, 4) > "2022" Then
+        If checkLine.Substring(25, 4) < "2008" Or checkLine.Substring(25, 4) > "2022" Then
 
             MessageBox.Show("This utility can only be used for 2008, 2009, 2010, 2011, 2012, 2013, 2014, 2015, 2016, 2017, 2018, 2019, 2020, 2021 and 2022 submissions.", "E R R O R", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return
@@ -77,32 +77,32 @@ Public Class frmMain
 
                 newFileName = "H"
                 frmComplete.HMDAorCRA = "HMDA"
-                frmComplete.year = checkLine.ToString.Substring(25, 4)
-                frmComplete.rid = checkLine.ToString.Substring(1, 10)
-                frmComplete.agencyCode = checkLine.ToString.Substring(11, 1)
-                frmComplete.instName = checkLine.ToString.Substring(46, 30).Trim
-                frmComplete.taxID = checkLine.ToString.Substring(29, 10)
-                frmComplete.contactName = checkLine.ToString.Substring(260, 30).Trim
-                frmComplete.contactPhone = checkLine.ToString.Substring(290, 12)
-                frmComplete.numLoans = checkLine.ToString.Substring(39, 7)
+                frmComplete.year = checkLine.Substring(25, 4)
+                frmComplete.rid = checkLine.Substring(1, 10)
+                frmComplete.agencyCode = checkLine.Substring(11, 1)
+                frmComplete.instName = checkLine.Substring(46, 30).Trim
+                frmComplete.taxID = checkLine.Substring(29, 10)
+                frmComplete.contactName = checkLine.Substring(260, 30).Trim
+                frmComplete.contactPhone = checkLine.Substring(290, 12)
+                frmComplete.numLoans = checkLine.Substring(39, 7)
 
             Case "3"
                 newFileName = "C"
                 frmComplete.HMDAorCRA = "CRA"
-                frmComplete.year = checkLine.ToString.Substring(25, 4)
-                frmComplete.rid = checkLine.ToString.Substring(1, 10)
-                frmComplete.agencyCode = checkLine.ToString.Substring(11, 1)
-                frmComplete.instName = checkLine.ToString.Substring(29, 30).Trim
+                frmComplete.year = checkLine.Substring(25, 4)
+                frmComplete.rid = checkLine.Substring(1, 10)
+                frmComplete.agencyCode = checkLine.Substring(11, 1)
+                frmComplete.instName = checkLine.Substring(29, 30).Trim
                 ' From 2010 on, the CRA header holds the tax ID at 256 instead of 235.
-                If checkLine.ToString.Substring(25, 4) < "2010" Then
-                    frmComplete.taxID = checkLine.ToString.Substring(235, 10)
+                If checkLine.Substring(25, 4) < "2010" Then
+                    frmComplete.taxID = checkLine.Substring(235, 10)
                 Else
-                    frmComplete.taxID = checkLine.ToString.Substring(256, 10)
+                    frmComplete.taxID = checkLine.Substring(256, 10)
                 End If
 
-                frmComplete.contactName = checkLine.ToString.Substring(136, 30).Trim
-                frmComplete.contactPhone = checkLine.ToString.Substring(166, 12)
-                frmComplete.numLoans = checkLine.ToString.Substring(206, 7)
+                frmComplete.contactName = checkLine.Substring(136, 30).Trim
+                frmComplete.contactPhone = checkLine.Substring(166, 12)
+                frmComplete.numLoans = checkLine.Substring(206, 7)
 
             Case Else
                 MessageBox.Show("The file selected does not seem to be a valid submission file.", "E R R O R", MessageBoxButtons.OK, MessageBoxIcon.Error)

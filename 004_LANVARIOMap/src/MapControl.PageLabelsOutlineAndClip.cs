@@ -712,7 +712,7 @@ namespace LANVARIO.Map
                             alias = MapInfo.Engine.Session.Current.Selections.DefaultSelection[i].Alias;
                             // Theme and cbank2 aliases are matched ignoring case, while
                             // "DotDensity" is matched case-sensitively.
-                            if (alias.ToUpper().Contains("LANVARIOThemeLayer".ToString().ToUpper()))
+                            if (alias.ToUpper().Contains("LANVARIOThemeLayer".ToUpper()))
                             {
                                 layer = (FeatureLayer)this.map.Map.Layers["LANVARIOThemeLayer"];
                             }
@@ -720,7 +720,7 @@ namespace LANVARIO.Map
                             {
                                 layer = (FeatureLayer)this.map.Map.Layers["LANVARIOTempDotDensityLayer"];
                             }
-                            else if (alias.ToUpper().Contains("cbank2".ToString().ToUpper()))
+                            else if (alias.ToUpper().Contains("cbank2".ToUpper()))
                             {
                                 layer = (FeatureLayer)this.map.Map.Layers["cbank2"];
                             }

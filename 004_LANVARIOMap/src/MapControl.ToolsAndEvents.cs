@@ -57,7 +57,7 @@ namespace LANVARIO.Map
                         // Selections from the info-tip, branch radius and selected-area layers are
                         // skipped. The test is case-insensitive and matches any alias containing
                         // one of these names.
-                        if (SelectionLayerName.ToUpper().Contains("DataLabelInfoTips".ToString().ToUpper()) == true || SelectionLayerName.ToUpper().Contains("BranchLocationMapRadius".ToString().ToUpper()) == true || (SelectionLayerName.ToUpper().Contains("Selected_Area".ToString().ToUpper()) == true)) 
+                        if (SelectionLayerName.ToUpper().Contains("DataLabelInfoTips".ToUpper()) == true || SelectionLayerName.ToUpper().Contains("BranchLocationMapRadius".ToUpper()) == true || (SelectionLayerName.ToUpper().Contains("Selected_Area".ToUpper()) == true)) 
                         { 
                             isLANVARIO_Temp_Layer = false;
                         }
@@ -298,7 +298,7 @@ namespace LANVARIO.Map
                     }
 
                     // A null name clears the left-button tool.
-                    map.Tools.LeftButtonTool = (mapToolName == null) ? null : mapToolName.ToString();
+                    map.Tools.LeftButtonTool = mapToolName;
 
                     if (mapToolName == "ArrowSelect")
                     {

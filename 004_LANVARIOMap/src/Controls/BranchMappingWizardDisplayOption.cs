@@ -632,19 +632,19 @@ namespace LANVARIO.Map.Controls
             if (ThemeManager.Instance.isSpecificInstAllChecked) //Matches with Top 200 Deposit Grid
             {
                 //Get records count for grid and records with graduated symbol's value A
-                tempGridTable = SQLDBManager.Instance.BranchMappingInstitutionData(ThemeManager.Instance.databaseName, ThemeManager.Instance.tableName, ThemeManager.Instance.searchWhere, ThemeManager.Instance.bankTypeSelected, ThemeManager.Instance.branchDepositAmtOperator, ThemeManager.Instance.LeftAmount, ThemeManager.Instance.RightAmount, ThemeManager.Instance.getSelectedBranchLocation, newInstituteType.ToString(), 0, string.Empty, string.Empty, ThemeManager.Instance.parentPath, 0,ThemeManager.Instance.colorByValue);
+                tempGridTable = SQLDBManager.Instance.BranchMappingInstitutionData(ThemeManager.Instance.databaseName, ThemeManager.Instance.tableName, ThemeManager.Instance.searchWhere, ThemeManager.Instance.bankTypeSelected, ThemeManager.Instance.branchDepositAmtOperator, ThemeManager.Instance.LeftAmount, ThemeManager.Instance.RightAmount, ThemeManager.Instance.getSelectedBranchLocation, newInstituteType, 0, string.Empty, string.Empty, ThemeManager.Instance.parentPath, 0,ThemeManager.Instance.colorByValue);
                 
             }
             else if (ThemeManager.Instance.colorByValue == "H_Name")
             {
                 // Get Top 20 deposit records from Get records count for grid and records with graduated symbol's value B
-                tempGridTable = SQLDBManager.Instance.BranchMappingInstitutionData(ThemeManager.Instance.databaseName, ThemeManager.Instance.tableName, ThemeManager.Instance.searchWhere, ThemeManager.Instance.bankTypeSelected, ThemeManager.Instance.branchDepositAmtOperator, ThemeManager.Instance.LeftAmount, ThemeManager.Instance.RightAmount, ThemeManager.Instance.getSelectedBranchLocation, newInstituteType.ToString(), 0, string.Empty, _selectedInstituteIds, ThemeManager.Instance.parentPath, 0, ThemeManager.Instance.colorByValue);
+                tempGridTable = SQLDBManager.Instance.BranchMappingInstitutionData(ThemeManager.Instance.databaseName, ThemeManager.Instance.tableName, ThemeManager.Instance.searchWhere, ThemeManager.Instance.bankTypeSelected, ThemeManager.Instance.branchDepositAmtOperator, ThemeManager.Instance.LeftAmount, ThemeManager.Instance.RightAmount, ThemeManager.Instance.getSelectedBranchLocation, newInstituteType, 0, string.Empty, _selectedInstituteIds, ThemeManager.Instance.parentPath, 0, ThemeManager.Instance.colorByValue);
                 
             }
             else
             {
                 // Get Top 20 deposit records from Get records count for grid and records with graduated symbol's value c
-                tempGridTable = SQLDBManager.Instance.BranchMappingInstitutionData(ThemeManager.Instance.databaseName, ThemeManager.Instance.tableName, ThemeManager.Instance.searchWhere, ThemeManager.Instance.bankTypeSelected, ThemeManager.Instance.branchDepositAmtOperator, ThemeManager.Instance.LeftAmount, ThemeManager.Instance.RightAmount, ThemeManager.Instance.getSelectedBranchLocation, newInstituteType.ToString(), 0, _selectedInstituteIds, string.Empty, ThemeManager.Instance.parentPath, 0, ThemeManager.Instance.colorByValue);
+                tempGridTable = SQLDBManager.Instance.BranchMappingInstitutionData(ThemeManager.Instance.databaseName, ThemeManager.Instance.tableName, ThemeManager.Instance.searchWhere, ThemeManager.Instance.bankTypeSelected, ThemeManager.Instance.branchDepositAmtOperator, ThemeManager.Instance.LeftAmount, ThemeManager.Instance.RightAmount, ThemeManager.Instance.getSelectedBranchLocation, newInstituteType, 0, _selectedInstituteIds, string.Empty, ThemeManager.Instance.parentPath, 0, ThemeManager.Instance.colorByValue);
                 
             }
 

@@ -655,7 +655,7 @@ namespace LANVARIO.Map.Controls
                                                       FontStyle.Underline);
                     // The tag is a string and not a DemogVars. Selection code that casts tags to
                     // DemogVars therefore skips this entry.
-                    treeChildNode.Tag = "Add New".Replace(" ", "") + "1";
+                    treeChildNode.Tag = "AddNew1";
                     treeChildNode.ToolTipText = "Add New";
                     treeChildNodes.Add(treeChildNode);
                     treeChildNode.CheckboxVisible = false;

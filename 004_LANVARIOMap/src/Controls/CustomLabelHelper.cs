@@ -542,7 +542,7 @@ namespace LANVARIO.Map.Controls
                     treeNode.NodeFont = underlineFont;
                     treeNode.ForeColor = Color.Blue;
                     treeNode.NodeFont = new System.Drawing.Font(treeNode.NodeFont.FontFamily, treeNode.NodeFont.Size, FontStyle.Underline);
-                    treeNode.Tag = "Add New".Replace(" ", "");
+                    treeNode.Tag = "AddNew";
                     treeNode.ToolTipText = "Add New";
                     listTreeNode.Add(treeNode);
 
@@ -691,7 +691,7 @@ namespace LANVARIO.Map.Controls
                     treeNode.NodeFont = underlineFont;
                     treeNode.ForeColor = Color.Blue;
                     treeNode.NodeFont = new System.Drawing.Font(treeNode.NodeFont.FontFamily, treeNode.NodeFont.Size, FontStyle.Underline);
-                    treeNode.Tag = "Add New".Replace(" ", "");
+                    treeNode.Tag = "AddNew";
                     treeNode.ToolTipText = "Add New";
                     listTreeNode.Add(treeNode);
 

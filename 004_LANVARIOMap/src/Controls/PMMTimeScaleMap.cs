@@ -195,19 +195,19 @@ namespace LANVARIO.Map.Controls
             {
                 ThemeManager.Instance.DefaultTimeScaleMappingSymbolStyleSettings = new DefaultTimeScaleMappingSymbolStyleSettings
                 {
-                    FontName = (string)(strFontName),
-                    FontCode = (string)(strFontCode),
-                    FontSize = (string)(strFontSize),
-                    FontForeColor = (string)(strFontForeColor),
+                    FontName = strFontName,
+                    FontCode = strFontCode,
+                    FontSize = strFontSize,
+                    FontForeColor = strFontForeColor,
                 };
             }
 
             ThemeManager.Instance.MapControl.DefaultTimeScaleMappingSymbolStyle = new MapControl.DefaultTimeScaleMappingSymbolStyleInfo
             {
-                FontName = (string)(strFontName),
-                FontCode = (string)(strFontCode),
-                FontSize = (string)(strFontSize),
-                FontForeColor = (string)(strFontForeColor),
+                FontName = strFontName,
+                FontCode = strFontCode,
+                FontSize = strFontSize,
+                FontForeColor = strFontForeColor,
             };
 
             return errorFieldName;

@@ -354,7 +354,7 @@ namespace LANVARIO.Map.Controls
                 // without upsetting this loop.
                 Array.ForEach(listBoxSelectedDataLayers.Items.OfType<string>().ToArray(), item =>
                 {
-                    ClearListUsingNodes(item.ToString(), null);
+                    ClearListUsingNodes(item, null);
                 });
                 SelectedAssessmentAreaForPrint.Clear();
                 listBoxSelectedDataLayers.Items.Clear();

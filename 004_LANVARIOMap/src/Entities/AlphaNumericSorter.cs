@@ -74,7 +74,7 @@ namespace LANVARIO.Map.Entities
                     string iX = new string(numX);
                     string iY = new string(numY);
                     // Mixed or text runs use String.CompareTo, which is culture-sensitive.
-                    int resx = (((String)iX).CompareTo(iY));
+                    int resx = iX.CompareTo(iY);
 
                     if (resx != 0)
                         return resx;
