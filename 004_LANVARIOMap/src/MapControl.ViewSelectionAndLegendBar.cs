@@ -105,11 +105,6 @@ namespace LANVARIO.Map
                 layer.Table.InsertFeature(ft);
                 CustomLabelHelper.Instance.ShowLabelToolTip();
 
-                Location LocationOnMap = new Location();
-                // X is stored as Latitude and Y as Logitude, and this Location is not used
-                // afterwards.
-                LocationOnMap.Latitude = point.X;
-                LocationOnMap.Logitude = point.Y;
 
                 DPoint dp = new DPoint(point.X, point.Y);
                 Distance distanceCurrent = new MapInfo.Geometry.Distance(Map.Map.Zoom.Value, Map.Map.Zoom.Unit);

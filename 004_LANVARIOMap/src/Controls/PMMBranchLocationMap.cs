@@ -939,8 +939,7 @@ namespace LANVARIO.Map.Controls
             // FIPS_55 and obj are added so the join in GetLMITract can match tracts and return
             // their shapes.
             tempSearchInfo.QueryDefinition.AppendColumns(new string[] { "FIPS_55", "obj" });
-            IResultSetFeatureCollection rfcTemp = Session.Current.Catalog.Search(seachTableName, tempSearchInfo);
-            return rfcTemp;
+            return Session.Current.Catalog.Search(seachTableName, tempSearchInfo);
         }
 
         /// <summary>

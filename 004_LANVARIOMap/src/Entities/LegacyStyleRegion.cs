@@ -64,8 +64,7 @@ namespace LANVARIO.Map.Entities
 		/// <returns></returns>
 		public System.Drawing.Color GetRegionColor()
 		{
-			System.Drawing.Color result = this.RegionColor.ConvertWin32ToARGBOpaque();
-			return result;
+			return this.RegionColor.ConvertWin32ToARGBOpaque();
 		}
 
 		/// <summary>
@@ -85,9 +84,8 @@ namespace LANVARIO.Map.Entities
 			System.Drawing.Color foreColor = this.RegionColor.ConvertWin32ToARGBOpaque();
 			System.Drawing.Color backColor = this.RegionBackColor.ConvertWin32ToARGBOpaque();
 
-			AreaStyle result = new AreaStyle(new SimpleLineStyle(new LineWidth((double)this.RegionBorderWidth, uLineWidthType), nLineStylePattern, borderColor),
+			return new AreaStyle(new SimpleLineStyle(new LineWidth((double)this.RegionBorderWidth, uLineWidthType), nLineStylePattern, borderColor),
 				new SimpleInterior(this.RegionPattern, foreColor, backColor, this.RegionTransparent));
-			return result;
 		}
 
 		/// <summary>

@@ -209,8 +209,7 @@ namespace LANVARIO.Map.Entities
 				uBitmapStyle = BitmapStyles.ShowWhiteBackground;
 			}
 			System.Drawing.Color color = this.SymbolBitmapColor.ConvertWin32ToARGBOpaque();
-			BitmapPointStyle result = new BitmapPointStyle(this.SymbolBitmapName, uBitmapStyle, color, (double)this.SymbolBitmapSize);
-			return result;
+			return new BitmapPointStyle(this.SymbolBitmapName, uBitmapStyle, color, (double)this.SymbolBitmapSize);
 		}
 
 		/// <summary>
@@ -220,8 +219,7 @@ namespace LANVARIO.Map.Entities
 		private BasePointStyle GetSymbolVectorStyle()
 		{
 			System.Drawing.Color color = this.SymbolVectorColor.ConvertWin32ToARGBOpaque();
-			SimpleVectorPointStyle result = new SimpleVectorPointStyle((short)this.SymbolCharacter, color, (double)this.SymbolVectorSize);
-			return result;
+			return new SimpleVectorPointStyle((short)this.SymbolCharacter, color, (double)this.SymbolVectorSize);
 		}
 
 		/// <summary>

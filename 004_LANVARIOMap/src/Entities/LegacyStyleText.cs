@@ -116,10 +116,9 @@ namespace LANVARIO.Map.Entities
 			System.Drawing.Color foreColor = this.TextFontColor.ConvertWin32ToARGBOpaque();
 			System.Drawing.Color backColor = this.TextFontBackColor.ConvertWin32ToARGBOpaque();
 
-			TextStyle result = new TextStyle(new MapInfo.Styles.Font(this.TextFont_Name, this.TextFont_Size,
+			return new TextStyle(new MapInfo.Styles.Font(this.TextFont_Name, this.TextFont_Size,
 				foreColor, backColor,
 				uFontFaceStyle, uFontWeight, uTextEffect, uTextDecoration, uTextCase, this.TextFontShadow, this.TextFontDblSpace));
-			return result;
 		}
 
 		/// <summary>
@@ -151,8 +150,7 @@ namespace LANVARIO.Map.Entities
 			// The size passes through a string in the current culture, so 10.5 becomes "10.5" and
 			// then 10.5f. A size of zero or less makes the Font constructor throw
 			// ArgumentException.
-			System.Drawing.Font result = new System.Drawing.Font(this.TextFont_Name, float.Parse(this.TextFont_Size.ToString()), uStyle);
-			return result;
+			return new System.Drawing.Font(this.TextFont_Name, float.Parse(this.TextFont_Size.ToString()), uStyle);
 		}
 
 		/// <summary>

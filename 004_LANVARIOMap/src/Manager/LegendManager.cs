@@ -156,7 +156,6 @@ namespace LANVARIO.Map.Manager {
                 legenformat.FontWeight = FontWeight.Normal;
                 bool IsLayerExist = false;
 
-                List<MapInfo.Mapping.Legends.CustomLegendFrameRow> legendmar = new List<MapInfo.Mapping.Legends.CustomLegendFrameRow>();
                 if (_mapControl.Map.Map != null) {
                     // The control is cleared only when the map exists, so a null map leaves the
                     // earlier items in place.
@@ -393,7 +392,6 @@ namespace LANVARIO.Map.Manager {
                 legenformat.FontWeight = FontWeight.Normal;
                 bool IsLayerExist = false;
 
-                List<MapInfo.Mapping.Legends.CustomLegendFrameRow> legendmar = new List<MapInfo.Mapping.Legends.CustomLegendFrameRow>();
                 if (_mapControl.Map.Map != null) {
                     legendControl.Clear();
                     //loop through each layer in the mapcontrol's map and get the style of that layer using which create legend frame
