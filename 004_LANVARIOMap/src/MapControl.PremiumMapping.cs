@@ -242,12 +242,12 @@ namespace LANVARIO.Map
             grid1.Refresh();
             Map.Size = new Size(Map.Width - 1, Map.Height - 1);
             DisplayGridAtlas(ThemeManager.Instance.MapControl.IsShowGridOptionChecked);
-            GridAtlas.Size = new Size(map.Width - 19, map.Height - 19);
-            gridAltasControl1.Width = map.Width - 19;
-            gridAltasControl2.Height = map.Height - 19;
-            gridAltasControl1.Height = 19;
-            gridAltasControl2.Width = 19;
-            gridSpacer.Size = new Size(19, 19);
+            GridAtlas.Size = new Size(map.Width - ConstantHelper.GRID_RULER_WIDTH, map.Height - ConstantHelper.GRID_RULER_WIDTH);
+            gridAltasControl1.Width = map.Width - ConstantHelper.GRID_RULER_WIDTH;
+            gridAltasControl2.Height = map.Height - ConstantHelper.GRID_RULER_WIDTH;
+            gridAltasControl1.Height = ConstantHelper.GRID_RULER_WIDTH;
+            gridAltasControl2.Width = ConstantHelper.GRID_RULER_WIDTH;
+            gridSpacer.Size = new Size(ConstantHelper.GRID_RULER_WIDTH, ConstantHelper.GRID_RULER_WIDTH);
         }
 
         public void RefreshAltasGrid()

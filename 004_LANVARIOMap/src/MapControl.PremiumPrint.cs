@@ -510,16 +510,16 @@ namespace LANVARIO.Map
             // rulers get zero width and height.
             int factor = printerResolution / 100;
 
-            gridSpacer.Size = new Size(factor * 19, factor * 19);
+            gridSpacer.Size = new Size(factor * ConstantHelper.GRID_RULER_WIDTH, factor * ConstantHelper.GRID_RULER_WIDTH);
             gridSpacer.DrawToBitmap(mapImage, new Rectangle(new Point(0, 0), mapImage.Size));
             gridAltasControl1.GridLineDPI = printerResolution;
-            gridAltasControl1.Width = mapImage.Width - (factor * 19);
-            gridAltasControl1.Height = (factor * 19);
-            gridAltasControl1.DrawToBitmap(mapImage, new Rectangle(new Point((factor * 19), 0), mapImage.Size));
+            gridAltasControl1.Width = mapImage.Width - (factor * ConstantHelper.GRID_RULER_WIDTH);
+            gridAltasControl1.Height = (factor * ConstantHelper.GRID_RULER_WIDTH);
+            gridAltasControl1.DrawToBitmap(mapImage, new Rectangle(new Point((factor * ConstantHelper.GRID_RULER_WIDTH), 0), mapImage.Size));
             gridAltasControl2.GridLineDPI = printerResolution;
-            gridAltasControl2.Height = mapImage.Height - (factor * 19);
-            gridAltasControl2.Width = (factor * 19);
-            gridAltasControl2.DrawToBitmap(mapImage, new Rectangle(new Point(0, (factor * 19)), mapImage.Size));
+            gridAltasControl2.Height = mapImage.Height - (factor * ConstantHelper.GRID_RULER_WIDTH);
+            gridAltasControl2.Width = (factor * ConstantHelper.GRID_RULER_WIDTH);
+            gridAltasControl2.DrawToBitmap(mapImage, new Rectangle(new Point(0, (factor * ConstantHelper.GRID_RULER_WIDTH)), mapImage.Size));
             return mapImage;
         }
 

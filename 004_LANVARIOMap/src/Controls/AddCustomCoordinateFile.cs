@@ -445,10 +445,10 @@ namespace LANVARIO.Map.Controls
 
                 // Four parts, read as alpha, red, green and blue: opaque 255 with gray
                 // 128,128,128. The symbol code is 35 and the size is 12.
-                String[] color = "255,128,128,128".Split(',');
+                String[] color = ConstantHelper.DEFAULTCUSTOMCOORDINATESYMBOLCOLOR.Split(',');
                 if (color != null && color.Length > 3)
                 {
-                    _defaultSymbolStyle = new MapInfo.Styles.SimpleVectorPointStyle(Convert.ToInt16(35), Color.FromArgb(Convert.ToInt32(color[0].Trim()), Convert.ToInt32(color[1].Trim()), Convert.ToInt32(color[2].Trim()), Convert.ToInt32(color[3].Trim())), Convert.ToDouble(12));
+                    _defaultSymbolStyle = new MapInfo.Styles.SimpleVectorPointStyle(ConstantHelper.DEFAULTCUSTOMCOORDINATEPOINTCODE, Color.FromArgb(Convert.ToInt32(color[0].Trim()), Convert.ToInt32(color[1].Trim()), Convert.ToInt32(color[2].Trim()), Convert.ToInt32(color[3].Trim())), ConstantHelper.DEFAULTCUSTOMCOORDINATEPOINTSIZE);
                 }
                 string style = _defaultSymbolStyle.ToString(MapInfo.Styles.StyleStringType.MapBasic);
 

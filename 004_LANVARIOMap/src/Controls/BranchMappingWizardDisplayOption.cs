@@ -861,8 +861,8 @@ namespace LANVARIO.Map.Controls
                 }
 
                 //Set Default symbol size
-                ThemeManager.Instance.defaultBranchPointCode = 34;
-                ThemeManager.Instance.defaultBranchPointSize = 14;
+                ThemeManager.Instance.defaultBranchPointCode = ConstantHelper.DEFAULTBRANCHPOINTCODE;
+                ThemeManager.Instance.defaultBranchPointSize = ConstantHelper.DEFAULTBRANCHPOINTSIZE;
                 //Direct creation of object because global varaible has been reset from property 'ThemeManager.Instance.defaultBranchPointCode'
                 ThemeManager.Instance.BMWDisplayRestBranchStyle = new SimpleVectorPointStyle(ThemeManager.Instance.defaultBranchPointCode, lblDisplayRest.BackColor, ThemeManager.Instance.defaultBranchPointSize);
 
@@ -953,9 +953,9 @@ namespace LANVARIO.Map.Controls
                 ThemeManager.Instance.boolDisplayRest = chkDisplayRest.Checked;
                 // "Display Rest" draws every branch of the loaded table, so it is refused above
                 // 5000 rows.
-                if (_finalTableFromPrevWindow.Rows.Count > 5000 && ThemeManager.Instance.boolDisplayRest)
+                if (_finalTableFromPrevWindow.Rows.Count > ConstantHelper.BRANCHMAPPINGDATALIMITVALUE && ThemeManager.Instance.boolDisplayRest)
                 {
-                    MessageBox.Show("More than " + 5000 + " records.Please apply more filter");  
+                    MessageBox.Show("More than " + ConstantHelper.BRANCHMAPPINGDATALIMITVALUE + " records.Please apply more filter");  
                     return;
                 }
                 this.ControlBox = false;

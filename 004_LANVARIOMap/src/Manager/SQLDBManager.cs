@@ -2821,7 +2821,7 @@ namespace LANVARIO.Map.Manager
                 dbCommand.Parameters.Add(paramGroupByColumn);
                 // Allows 700 seconds instead of the 30-second default. A longer query times out,
                 // is handled, and returns null.
-                dbCommand.CommandTimeout = 700;
+                dbCommand.CommandTimeout = ConstantHelper.BranchMappingInstitutionExecution_Timeout;
 
                 branchMappingInstitutionDataSet = sqlDatabase.ExecuteDataSet(dbCommand);
             }

@@ -98,8 +98,8 @@ namespace LANVARIO.Map.Manager
                         break;
                 }
                 // Same symbol code and size as the default point style built below.
-                defaultBranchPointCode = 34;
-                defaultBranchPointSize = 14;
+                defaultBranchPointCode = ConstantHelper.DEFAULTBRANCHPOINTCODE;
+                defaultBranchPointSize = ConstantHelper.DEFAULTBRANCHPOINTSIZE;
                 databaseName = string.Empty;
                 tableName = string.Empty;
                 if (!string.IsNullOrEmpty(branchSettings.BranchDataSource))
@@ -270,8 +270,8 @@ namespace LANVARIO.Map.Manager
                 }
                 unselectedIds = string.Empty;
 
-                defaultBranchPointStyle = new SimpleVectorPointStyle(34,
-                    ColorTranslator.FromHtml("#00FF00"), 14);
+                defaultBranchPointStyle = new SimpleVectorPointStyle(ConstantHelper.DEFAULTBRANCHPOINTCODE,
+                    ColorTranslator.FromHtml("#00FF00"), ConstantHelper.DEFAULTBRANCHPOINTSIZE);
                 // A clone, so that replacing or changing the style to apply does not change
                 // defaultBranchPointStyle.
                 defaultBranchPointStyleToApply = defaultBranchPointStyle.Clone() as BasePointStyle;

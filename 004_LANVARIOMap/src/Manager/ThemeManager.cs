@@ -341,8 +341,8 @@ namespace LANVARIO.Map.Manager {
         public string colorByValue = string.Empty;
         public string colorByBranchTextforLegend = string.Empty;
         public string labelByValue = string.Empty;
-        public short defaultBranchPointCode = 34;
-        public double defaultBranchPointSize = 14;
+        public short defaultBranchPointCode = ConstantHelper.DEFAULTBRANCHPOINTCODE;
+        public double defaultBranchPointSize = ConstantHelper.DEFAULTBRANCHPOINTSIZE;
         public string databaseName = string.Empty;
         public string tableName = string.Empty;
         public string searchWhere = string.Empty;

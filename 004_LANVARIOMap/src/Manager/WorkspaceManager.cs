@@ -87,8 +87,9 @@ namespace LANVARIO.Map.Manager
 			// lie strictly between -360 and 360, and Y strictly between -90 and 90. A false return
 			// lets callers fall back to ViewEntireMap. For example, zoom 0 or centerY 90 is
 			// rejected.
-			if (map != null && zoom > 0 && zoom < 25000 &&
-				centerX > -360 && centerX < 360 && centerY > -90 && centerY < 90)
+			if (map != null && zoom > ConstantHelper.MINMAPZOOM_MILES && zoom < ConstantHelper.MAXMAPZOOM_MILES &&
+				centerX > ConstantHelper.MINMAPCENTERX_DEGREES && centerX < ConstantHelper.MAXMAPCENTERX_DEGREES &&
+				centerY > ConstantHelper.MINMAPCENTERY_DEGREES && centerY < ConstantHelper.MAXMAPCENTERY_DEGREES)
 			{
 				MapInfo.Geometry.DPoint center = new MapInfo.Geometry.DPoint(centerX, centerY);
 				MapInfo.Geometry.Distance distance = new MapInfo.Geometry.Distance(zoom, map.Zoom.Unit);
@@ -1023,8 +1024,8 @@ namespace LANVARIO.Map.Manager
 			// The zoom range is applied only when both ends lie within 0 to 25000 miles and the
 			// minimum does not exceed the maximum. For example, min 10 and max 5 leaves the
 			// layer's existing range unchanged.
-			if (layer.ZoomMin >= 0 && layer.ZoomMin <= 25000 &&
-				layer.ZoomMax >= 0 && layer.ZoomMax <= 25000 &&
+			if (layer.ZoomMin >= ConstantHelper.MINMAPZOOM_MILES && layer.ZoomMin <= ConstantHelper.MAXMAPZOOM_MILES &&
+				layer.ZoomMax >= ConstantHelper.MINMAPZOOM_MILES && layer.ZoomMax <= ConstantHelper.MAXMAPZOOM_MILES &&
 				layer.ZoomMin <= layer.ZoomMax)
 			{
 				flyr.VisibleRange = new MapInfo.Mapping.VisibleRange(layer.ZoomMin, layer.ZoomMax,
