@@ -6,7 +6,7 @@ namespace LANVARIO.Map
 {
     public partial class MapControl : UserControl
     {
-        // #9781 help to detect application activated/deactivated event
+        // help to detect application activated/deactivated event
         // Define delegate to collect event details
         private static WinEventDelegate procDelegate = new WinEventDelegate(WinEventProc);
         /// <summary>

@@ -38,7 +38,7 @@ namespace LANVARIO.Map
             int saveLayerIndex = 0;
             if (Dialog.ShowDialog() == DialogResult.OK)
             {
-                // PRJ-252(|Defect ID: # 1004|Issue ID: #22310) - This flag has been used while formatting the PMM assessment area title
+                // This flag has been used while formatting the PMM assessment area title
                 printExportFromPMMAssessment = true;  
                 EnableDisableControls(false);
 
@@ -157,7 +157,6 @@ namespace LANVARIO.Map
                                     // it copies the saved first layout into this new form.
                                     RestoreMapLayout(saveLayerIndex, mapPrintLayout, true);
 
-                                    //Bugzilla Id: 78414
                                     mapPrintLayout.Width = 1;
                                     mapPrintLayout.Height = 1;
                                     isFirstPrint = true;
@@ -393,7 +392,6 @@ namespace LANVARIO.Map
                                     
                                     RestoreMapLayout(saveLayerIndex, mapPrintLayout, true);
 
-                                    // Bugzilla Id: 78414
                                     mapPrintLayout.Width = 1;
                                     mapPrintLayout.Height = 1;
                                     // Lets pending window messages run so the restored 1x1 layout

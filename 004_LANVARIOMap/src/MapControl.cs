@@ -772,10 +772,10 @@ namespace LANVARIO.Map
                             // The dot density theme is reapplied only if it is still enabled and a
                             // layer is selected after the dialog closes. The legend is refreshed
                             // in either case.
-                            if (Manager.ThemeManager.Instance.ApplyDotDensity && Manager.ThemeManager.Instance.DotDensitySelectedLayer != null)// [INTEMP_END_4698]
+                            if (Manager.ThemeManager.Instance.ApplyDotDensity && Manager.ThemeManager.Instance.DotDensitySelectedLayer != null)
                             {
                                 ThemeManager.Instance.ApplyModifyDotDensityTheme(ThemeManager.Instance.IsLastDotDensityThemeDlgOpen);
-                                ThemeManager.Instance.IsDotDensityDialogApply = DotDensityPrefrence.DotDensityDialog;// [INTEMP_END_4698]
+                                ThemeManager.Instance.IsDotDensityDialogApply = DotDensityPrefrence.DotDensityDialog;
                             }
 
                             RefreshLoadLegend();
@@ -794,14 +794,14 @@ namespace LANVARIO.Map
 
                         if (Manager.ThemeManager.Instance.ShowModifyDotDensityThemeDlg())
                         {
-                            if (Manager.ThemeManager.Instance.ApplyDotDensity && Manager.ThemeManager.Instance.DotDensitySelectedLayer != null)// [INTEMP_END_4698]
+                            if (Manager.ThemeManager.Instance.ApplyDotDensity && Manager.ThemeManager.Instance.DotDensitySelectedLayer != null)
                             {
                                 // The map legend copy also shows the dot density theme on the
                                 // settings form before applying it. The docked legend handler does
                                 // not.
                                 mapConfigSettingForm1.ShowDotDensityTheme(true);
                                 ThemeManager.Instance.ApplyModifyDotDensityTheme(ThemeManager.Instance.IsLastDotDensityThemeDlgOpen);
-                                ThemeManager.Instance.IsDotDensityDialogApply = DotDensityPrefrence.DotDensityDialog;// [INTEMP_END_4698]
+                                ThemeManager.Instance.IsDotDensityDialogApply = DotDensityPrefrence.DotDensityDialog;
                             }
 
                             RefreshLoadLegend();

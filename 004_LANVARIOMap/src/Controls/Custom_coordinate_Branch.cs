@@ -443,7 +443,7 @@ namespace LANVARIO.Map.Controls
             XmlElement root = null;
             try
             {
-               //	Defect #2413, LOADING DIFFERENT SETTINGS FROM DATABASE
+               //	LOADING DIFFERENT SETTINGS FROM DATABASE
 
                 _defaultDoc  = ThemeManager.Instance.MapControl.GetmapConfigSettingFromDB();
                 // Settings come from the database first. The mapconfig.xml file in the application

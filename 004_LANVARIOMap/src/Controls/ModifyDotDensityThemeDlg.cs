@@ -49,7 +49,7 @@ namespace LANVARIO.Map.Controls
             }
         }
 
-        //MITAP#4280 Base property for number dot setting.
+        //Base property for number dot setting.
         public decimal BaseDotValues
         {
             set
@@ -842,7 +842,7 @@ namespace LANVARIO.Map.Controls
         }
 
         /// <summary>
-        /// Recomputes the maximum number of dots from the changed value per dot - MITAP#4280
+        /// Recomputes the maximum number of dots from the changed value per dot
         /// </summary>
         /// <param name="sender"></param>
         /// <param name="e"></param>
@@ -879,7 +879,7 @@ namespace LANVARIO.Map.Controls
         }
 
         /// <summary>
-        /// Legend control style sample refresh after text and color change MITAP#11025
+        /// Legend control style sample refresh after text and color change
         /// </summary>
         /// <param name="sender"></param>
         /// <param name="e"></param>
@@ -937,7 +937,6 @@ namespace LANVARIO.Map.Controls
             ThemeManager.Instance.IsDotDensityDialogCancel = true;
         }
       
-        //MITAP#4280
         /// <summary>
         /// Re-calculates values based on updated max dot and prepares legend with re-format.
         /// </summary>

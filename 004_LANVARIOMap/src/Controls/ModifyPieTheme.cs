@@ -53,7 +53,7 @@ namespace LANVARIO.Map.Controls
             // loops that read the palette.
             InitThemeColors();
 
-            //SIT #5615  initialize the legend
+            //initialize the legend
             Legend legend = legendControlPreview.Legend;
 
             if (legendControlPreview.Legend == null)
@@ -117,7 +117,6 @@ namespace LANVARIO.Map.Controls
                          }
                     }
             }
-            //end of SIT #5615
             // Clone the theme object and keep for Cancel operation
             _originalTheme = theme;
 
@@ -538,7 +537,6 @@ namespace LANVARIO.Map.Controls
                     (defaultcontrols[0] as System.Windows.Forms.Button).Click += new EventHandler(btnRestoreDefault_Click);
                 }
 
-                //SIT #5615
                 if (legendControlPreview.Legend == null)
                 {
                     Legend legend = null;
@@ -677,7 +675,6 @@ namespace LANVARIO.Map.Controls
         {
             try
             {
-                //Bug 5792
                 if (ThemeManager.Instance.ThemePieFillStyle == null)
                 {
                     // The lists are cleared rather than replaced when they exist, so any holder of
@@ -698,7 +695,6 @@ namespace LANVARIO.Map.Controls
                     ThemeManager.Instance.ThemePieExpression.Clear();
                 }
 
-                // End Bug 5792
                
                 for (int i = 0; i < _theme.Categories.Count; i++)
                 {

@@ -46,7 +46,6 @@ namespace LANVARIO.Map.Controls
         {
             InitializeComponent();
             ShowIcon = false;
-            //A E 2235 For fixed properly Atlas Grid
             txtVerticalPanel.Text = ThemeManager.Instance.MapControl.VerticalGridSize.ToString();
             txtHorizontalPanel.Text = ThemeManager.Instance.MapControl.HorizontalGridSize.ToString();
 
@@ -55,7 +54,6 @@ namespace LANVARIO.Map.Controls
             // Snapshot taken after loading. Apply restores these when a box exceeds 12, so the
             // fallback is the size at opening, not the designer default.
             LastVerticalValue = txtVerticalPanel.Text;
-            //A E 2235 For fixed properly Atlas Grid
         }
         #endregion 
 
@@ -79,7 +77,6 @@ namespace LANVARIO.Map.Controls
             }
             else
             {
-                //A E 2235 For fixed properly Atlas Grid
                 int horizontalPanels = 0;
                 // TryParse leaves 0 on failure, so text like "abc" is treated the same as "0".
                 int.TryParse(txtHorizontalPanel.Text, out horizontalPanels);
@@ -121,11 +118,9 @@ namespace LANVARIO.Map.Controls
                     txtVerticalPanel.Text = "1";
                 }
             }
-            //A E 2235 For fixed properly Atlas Grid
             Close();
         }
 
-        //A E 2235 For fixed properly Atlas Grid
         /// <summary>
         /// Clicked event for the apply button
         /// </summary>
@@ -148,7 +143,6 @@ namespace LANVARIO.Map.Controls
             }
             else
             {
-                //A E 2235 For fixed properly Atlas Grid
                 int.TryParse(txtHorizontalPanel.Text, out horizontalvalue);
                 int.TryParse(txtVerticalPanel.Text, out verticalvalue);
                 // The over-12 check runs before the zero and negative checks. The box is reset to
@@ -220,7 +214,6 @@ namespace LANVARIO.Map.Controls
             //A D 2235 For fixed properly Atlas Grid
             ThemeManager.Instance.MapControl.AddNewGridValues();
             ThemeManager.Instance.MapControl.ReDrawGrid(horizontalvalue, verticalvalue, "All");
-            //A E 2235 For fixed properly Atlas Grid
             Close();
             // This still runs after Close, because a dialog shown with ShowDialog only leaves its
             // modal loop once this handler returns.

@@ -182,7 +182,6 @@ namespace LANVARIO.Map.Controls
                         ThemeManager.Instance.IsModifyGridApply = GridAtlasApplyPrefrence.LayerPrefrence;
                     }
                 }
-                //A E 2147 Fixed Inconistency in GridAtlas Map preferences
                 if (areaStyleDialog.ShowDialog() == DialogResult.OK)
                 {
                 Apply();
@@ -195,7 +194,6 @@ namespace LANVARIO.Map.Controls
                     // checkbox change made before cancelling is kept, since it was already
                     // written, and this redraw shows it.
                     Apply();
-                    //A E 2147 Fixed Inconistency in GridAtlas Map preferences 
                 }
 
             }
@@ -230,7 +228,6 @@ namespace LANVARIO.Map.Controls
             var interiorStyle = areaStyleDialog.AreaStyle.Interior as MapInfo.Styles.SimpleInterior;
 
 
-            // A E 2235 For fixed properly Atlas Grid
             ThemeManager.Instance.MapControl.DefaultGridAtlasMapping.LineStyle = areaStyleDialog.AreaStyle.Clone() as MapInfo.Styles.AreaStyle;
             // Values derived from the style: the width is truncated, so 2.7 becomes 2. LineType is
             // 0 for pixel widths and 1 for any other unit. LineOpacity is 0 when the interior, not
@@ -247,7 +244,6 @@ namespace LANVARIO.Map.Controls
             ThemeManager.Instance.MapControl.ReDrawGrid();
 
         }
-        // A E 2147 Fixed Inconistency in GridAtlas Map preferences
 
 
         void checkBox_CheckedChanged(object sender, EventArgs e)
@@ -261,7 +257,6 @@ namespace LANVARIO.Map.Controls
             PMMCustomizeGrid pmmCustomizeGrid = new PMMCustomizeGrid();
             // A new dialog is made per click, so it always opens on the map's current sizes.
             pmmCustomizeGrid.ShowDialog(this);
-            //A E 2235 For fixed properly Atlas Grid
         }
 
         private void linkPrintExport_LinkClicked(object sender, LinkLabelLinkClickedEventArgs e)
@@ -282,7 +277,7 @@ namespace LANVARIO.Map.Controls
             if (chkbShowGrid.Checked)
             {
                 ThemeManager.Instance.MapControl.SetDefaultGridMapTool();                
-                //A E - #2062 ---> Default Grid showing before selecting save file path
+                //Default Grid showing before selecting save file path
                 if (!ThemeManager.Instance.MapControl.IsPremiumBranchLocationMapSession
                     && !ThemeManager.Instance.MapControl.IsPremiumTimeScaleMapSession)
                 {
@@ -303,7 +298,6 @@ namespace LANVARIO.Map.Controls
             // A D 2235 For fixed properly Atlas Grid
             else
             {
-                // A E 2235 For fixed properly Atlas Grid - 
                 ThemeManager.Instance.MapControl.DisplayGridAtlas(showGrid);
             }
         }

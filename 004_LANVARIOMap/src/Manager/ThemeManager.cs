@@ -464,9 +464,7 @@ namespace LANVARIO.Map.Manager {
         public BasePointStyle branchMappingSymbolStyle;
         private IndividualValueTheme _peerBranchMappingTheme;
 
-        // PSC Defect 826781: Range theme on bank point Starts here ***************************
         private RangedTheme _pointRangeTheme;
-        // PSC Defect 826781: Range theme on bank point Ends here ***************************
 
         /// <summary>
         ///colorForBankIndividualTheme
@@ -899,7 +897,7 @@ namespace LANVARIO.Map.Manager {
                 }
             }
             else if (IsBatch && IsNewAssessmentmap == 0 && modifyRangedThemeDlg != null && modifyRangedThemeDlg.rangedTheme.Table != null && modifyRangedThemeDlg.rangedTheme.Table.IsOpen) {
-                //Update the Theme with Custom Ranges - MITS 3500
+                //Update the Theme with Custom Ranges
 
                 DefaultRangeThemeChangeSettings.AllowEmptyRanges = modifyRangedThemeDlg.rangedTheme.AllowEmptyRanges;
                 DefaultRangeThemeChangeSettings.AllowEmptyRanges = modifyRangedThemeDlg.chkAllowEmptyRange.Checked;
@@ -1092,7 +1090,7 @@ namespace LANVARIO.Map.Manager {
                 modifyRangedThemeDlg.ApplyThemeForBatchPrinting();
             }
             else {
-                // MITS-5166 Rounding force default of 2 digits. Once we clicked cf tool on the layercontrol and
+                // Rounding force default of 2 digits. Once we clicked cf tool on the layercontrol and
                 // created a employment 5 recode theme shading, there is rounding issue.
                 if (_RangeThemeSettings == null && DefaultRangeThemeChangeSettings != null && modifyRangedThemeDlg.rangedTheme.Table != null && modifyRangedThemeDlg.rangedTheme.Table.IsOpen) {
                     modifyRangedThemeDlg.rangedTheme.AllowEmptyRanges = DefaultRangeThemeChangeSettings.AllowEmptyRanges;

@@ -57,7 +57,7 @@ namespace LANVARIO.Map.View
             {
                 ThemeManager.Instance.rangeThemeShadingOnMap = true;
             }
-            // Defect #5155::specifically to handle a pie themed workspace which is saved as a template after applying a shading theme.
+            // specifically to handle a pie themed workspace which is saved as a template after applying a shading theme.
             // Though the explicit clear of _demogvar should not be necessary, to eliminate a possibilty of having any
             // residual demogvars. But this is a special case wherein the template of a pie themed workspace is being saved after 
             // the shading theme is applied. In such a case, while restoring back the shading theme if the fallback
@@ -82,7 +82,7 @@ namespace LANVARIO.Map.View
             // The same local variable is reused for each theme type. Every restore call below gets
             // the theme of its own type, which may be null when the workspace has none.
             legacyTheme = _workspaceManager.GetLegacyTheme(LegacyThemeType.Pie);
-            // Defect #6993::In case of user saved setting->thematic shading theme "Range" and thematic theme "Pie", if now 
+            // In case of user saved setting->thematic shading theme "Range" and thematic theme "Pie", if now 
             // the user configures "Range", fallback on pie theme, as it was successful.
             if (RestorePieChartDisplay(legacyTheme, useAsTemplate) &&
                 !ThemeManager.Instance.rangeThemeShadingOnMap)

@@ -849,7 +849,7 @@ namespace LANVARIO.Map.View
                     //Above we check ThemeManager.Instance.rangeThemeShadingOnMap==false will enter RestoreRangeThemeDisplay.
                     //ThemeManager.Instance.rangeThemeShadingOnMap will become true if RestoreRangeThemeDisplay performs thematic.
                     //If saved map only contains pie(no range) RestoreRangeThemeDisplay will be performed twice.
-                    //This block will avoid that.(Bug 3891)
+                    //This block will avoid that.
                     if (ThemeManager.Instance.rangeThemeShadingOnMap == false && ThemeManager.Instance.rangeThemeDemogvarFromPie != null)
                     {
                         this._mapConfigManager.LastSelectedThematicShading = ThemeManager.Instance.rangeThemeDemogvarFromPie;

@@ -203,7 +203,6 @@ namespace LANVARIO.Map.View
                 {
                     labelCurrent.Text = "Current: None";
                 }
-                //#25796
                 if (_mapConfigManager.CurrentAssessmentAreas.Length > 50)
                 {
                     labelCurrent.Text += "...";
@@ -245,7 +244,6 @@ namespace LANVARIO.Map.View
                 {
                     lblCustomArea.Text = "Current: None";
                 }
-                //#25796
                 if (_mapConfigManager.CurrentCustomAreas.Length > 50)
                 {
                     lblCustomArea.Text += "...";
@@ -399,8 +397,8 @@ namespace LANVARIO.Map.View
             return strFinal + strPieces;
         }
 
-        /* SEPARATE METHOD CAUSE NOW HIGHLIGHTED DISPLAY FOR USER DEFINED -- #26303,26304 */
-        /* Replace Char space to change because highlighed ....... item are shown -- #26848 */
+        /* SEPARATE METHOD CAUSE NOW HIGHLIGHTED DISPLAY FOR USER DEFINED */
+        /* Replace Char space to change because highlighed ....... item are shown */
         internal string SplitToolTipForAssessment(string strOrig)
         {
             string strSpaceReplace = " , ";
@@ -503,7 +501,7 @@ namespace LANVARIO.Map.View
                 radioBtnCurrent.Checked = true;
             }
         }
-        //NEW METHOD SHOW OVERLAY -- #26319
+        //NEW METHOD SHOW OVERLAY
         private void ApplyThematicOverlay()
         {
             AreaType selectetedType = (radioBtnCensusTract.Checked ? AreaType.Tract : (radioBtnCountry.Checked ? AreaType.County : (radioBtnMSA.Checked ? AreaType.MSA : (radioBtnState.Checked ? AreaType.State : AreaType.Tract))));
