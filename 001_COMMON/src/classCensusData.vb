@@ -235,6 +235,7 @@ Public Class classCensusData
 
                 census.Open()
                 ICode = cmd.ExecuteScalar
+                If ICode Is Nothing Then Return TractName
 
             Else
 
