@@ -47,7 +47,7 @@ Public Class classDESApp
     Public Shared Function GetBackupFileList() As List(Of String)
         Dim result As List(Of String) = New List(Of String)
         Try
-            ' Lists the relative "Autoback" folder, not strAutobackDir. Any error is swallowed and
+            ' Lists the relative "Autoback" folder, not strAutobackDir. Any error is logged and
             ' an empty or partial list is returned.
             Dim files As String() = Directory.GetFiles("Autoback")
 
@@ -55,7 +55,7 @@ Public Class classDESApp
                 result.Add(Path.GetFileName(f))
             Next
         Catch ex As Exception
-
+            classSubmission.LogError("GetBackupFileList failed. - " & ex.Message)
         End Try
 
         Return result
