@@ -78,8 +78,9 @@ Public Class frmExampleMain
             Case 1
                 MessageBox.Show("The submission has loan records that are not complete; it cannot be exported.", "M E S S A G E", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Case 0
-                classExport.setRecsAsEx(file, "LAR")
-                MessageBox.Show("The submission's loan records are marked exported.", "M E S S A G E", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                If classExport.setRecsAsEx(file, "LAR") Is Nothing Then
+                    MessageBox.Show("The submission's loan records are marked exported.", "M E S S A G E", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                End If
         End Select
     End Sub
 

@@ -72,11 +72,12 @@ Public Class classExport
         Catch ex As Exception
             classSubmission.LogError("ErrorsExist - " + ex.Message)
             MessageBox.Show("A database error has occurred." & System.Environment.NewLine & "Please contact Technical Support for assistance." & System.Environment.NewLine + System.Environment.NewLine + "Export will now Terminate.", "E R R O R", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return -1
         Finally
             cn.Close()
         End Try
 
-        ' Returns Nothing on success and on failure alike; errors surface only in the log and the
+        ' Returns Nothing on success and -1 on failure; error details surface in the log and the
         ' message box.
         Return Nothing
     End Function
