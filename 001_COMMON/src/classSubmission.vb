@@ -89,7 +89,9 @@ Public MustInherit Class classSubmission
                 _Transmittal = TS
                 ' Filename now follows the new transmittal, so this save writes into the copy and
                 ' leaves the original untouched.
-                SaveTransmittalToDB()
+                If Not SaveTransmittalToDB() Then
+                    Throw New Exception("SaveTransmittalToDB failed.")
+                End If
 
                 If File.Exists(filename) Then
                     File.Delete(oldFilename)
@@ -306,9 +308,11 @@ Public MustInherit Class classSubmission
         Dim sFile As String = "data/" & ff.Name.Substring(0, 17) & ".sdf"
 
         Try
-            ' Deleted first because File.Copy does not overwrite an existing target.
+            ' The backup is copied beside the live file first, so the live file is removed only
+            ' once the copy exists; File.Move does not overwrite an existing target.
+            File.Copy(selectFile, sFile & ".tmp", True)
             File.Delete(sFile)
-            File.Copy(selectFile, sFile)
+            File.Move(sFile & ".tmp", sFile)
         Catch ex As Exception
             LogError("Restore of backup file failed. " & ex.Message)
             Return False
@@ -496,7 +500,10 @@ Public MustInherit Class classSubmission
 
             Try
                 _Transmittal = TS
-                SaveTransmittalToDB()
+                If Not SaveTransmittalToDB() Then
+                    _Transmittal = TS_Save
+                    Return False
+                End If
             Catch ex As Exception
                 _Transmittal = TS_Save
                 Return False

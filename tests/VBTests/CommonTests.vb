@@ -92,6 +92,8 @@ Public Class CommonTests
         Next
         Assert.AreEqual({"0123456789-9-2022-3.abk", "0123456789-9-2022-4.abk"}, Directory.GetFiles("Autoback").Select(Function(f) Path.GetFileName(f)).OrderBy(Function(n) n))
 
+        Assert.IsFalse(classSubmission.RestoreBackupFile("Autoback/0123456789-9-2022-9.abk"))
+        Assert.IsTrue(File.Exists("data/0123456789-9-2022.sdf"))
         File.Delete("data/0123456789-9-2022.sdf")
         Assert.IsTrue(classSubmission.RestoreBackupFile("Autoback/0123456789-9-2022-4.abk"))
         Assert.AreEqual("First Bank", classSubmission.GetInstitutionFromFile("data/0123456789-9-2022.sdf"))
