@@ -12,6 +12,7 @@ Public Class frmAdvancedOptions
             If .ShowDialog = Windows.Forms.DialogResult.OK Then
                 Me.DialogResult = Windows.Forms.DialogResult.OK
             End If
+            .Dispose()
 
         End With
     End Sub
@@ -24,6 +25,7 @@ Public Class frmAdvancedOptions
             If .ShowDialog = Windows.Forms.DialogResult.OK Then
                 Me.DialogResult = Windows.Forms.DialogResult.OK
             End If
+            .Dispose()
 
         End With
     End Sub
