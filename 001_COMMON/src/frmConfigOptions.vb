@@ -269,16 +269,18 @@ Public Class frmConfigOptions
         ' If the Branch Site status has been modified, we must check for input of prefix
         '   and notify user of action to be taken and possible outcome
         '****************************************************************************
-        If branchChange = True Then
+        If branchChange = True Or chkBranch.Checked = True Then
             If chkBranch.Checked = True Then
-                MessageBox.Show("You are modifying ALL submissions from a home office to a branch site." & Environment.NewLine & _
-                                "A four character branch site prefix will be assigned to each loan record" & Environment.NewLine & _
-                                "for ALL submissions in the " & sv & " software." & Environment.NewLine & Environment.NewLine & _
-                                "Assigning the branch prefix will reduce the length of the loan number to" & Environment.NewLine & _
-                                "21 characters.  Loan numbers with greater than 21 characters will be" & Environment.NewLine & _
-                                "truncated during export to accomodate the branch site prefix.", _
-                                "M E S S A G E", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                ' The prefix is validated only when the branch status itself changes. MaxLength 4
+                If branchChange = True Then
+                    MessageBox.Show("You are modifying ALL submissions from a home office to a branch site." & Environment.NewLine & _
+                                    "A four character branch site prefix will be assigned to each loan record" & Environment.NewLine & _
+                                    "for ALL submissions in the " & sv & " software." & Environment.NewLine & Environment.NewLine & _
+                                    "Assigning the branch prefix will reduce the length of the loan number to" & Environment.NewLine & _
+                                    "21 characters.  Loan numbers with greater than 21 characters will be" & Environment.NewLine & _
+                                    "truncated during export to accomodate the branch site prefix.", _
+                                    "M E S S A G E", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                End If
+                ' The prefix is validated whenever the branch box is checked. MaxLength 4
                 ' and upper-case casing cap it at four upper-case characters, and this check rules
                 ' out fewer.
                 If txtPrefix.TextLength = 0 Then
@@ -322,11 +324,13 @@ Public Class frmConfigOptions
                 Exit Sub
             End If
         End If
-        DialogResult = Windows.Forms.DialogResult.OK
         If saveConfig() = True Then
+            DialogResult = Windows.Forms.DialogResult.OK
             UpdateVariables()
             MessageBox.Show("Configuration successfully saved.", "M E S S A G E", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Me.Close()
+        Else
+            MessageBox.Show("Configuration could not be saved.", "W A R N I N G", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End If
     End Sub
 
@@ -348,9 +352,9 @@ Public Class frmConfigOptions
 
     Private Sub txtBackupCopies_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtBackupCopies.KeyPress
         Select Case e.KeyChar.ToString
-            ' The key character is compared as a number, so only the digits 1-9 pass. "0" falls
+            ' The key character is compared as text, so only the digits 1-9 pass. "0" falls
             ' through to Case Else and is refused. With MaxLength 1 the box holds one character.
-            Case 1 To 9
+            Case "1" To "9"
                 frmChanged = True
             ' A lone "." gets past this filter, but Val(".") is 0, so the retention check on save
             ' rejects it.
