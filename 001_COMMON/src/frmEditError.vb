@@ -75,11 +75,11 @@ Public Class frmEditError
 
         'Report is generated or run to generate the pages
         rpt.Run()
-        Call GrapeCity.ActiveReports.PrintExtension.Print(rpt.Document, True, True)
+        Dim printed As Boolean = GrapeCity.ActiveReports.PrintExtension.Print(rpt.Document, True, True)
 
         Windows.Forms.Cursor.Current = Cursors.Default
 
-        MessageBox.Show("Online Error Report printed successfully.", "M E S S A G E", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        If printed Then MessageBox.Show("Online Error Report printed successfully.", "M E S S A G E", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
     End Sub
 

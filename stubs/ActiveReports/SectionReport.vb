@@ -146,8 +146,11 @@ Public Module PrintExtension
         Print(document, False, False)
     End Sub
 
-    ''' <summary>Prints the pages of a run on the document's printer (the default one when its name is empty).</summary>
-    Public Sub Print(ByVal document As ReportDocument, ByVal showPrintDialog As Boolean, ByVal showProgressDialog As Boolean)
+    ''' <summary>
+    ''' Prints the pages of a run on the document's printer (the default one when its name is empty); False when the
+    ''' print dialog is cancelled.
+    ''' </summary>
+    Public Function Print(ByVal document As ReportDocument, ByVal showPrintDialog As Boolean, ByVal showProgressDialog As Boolean) As Boolean
         Using pd As New PrintDocument()
             pd.DocumentName = document.Name
             If document.Printer.PrinterName <> "" Then pd.PrinterSettings = document.Printer
@@ -155,7 +158,7 @@ Public Module PrintExtension
             If showPrintDialog Then
                 Using dlg As New PrintDialog()
                     dlg.Document = pd
-                    If dlg.ShowDialog() <> DialogResult.OK Then Return
+                    If dlg.ShowDialog() <> DialogResult.OK Then Return False
                 End Using
             End If
             If Not showProgressDialog Then pd.PrintController = New StandardPrintController()
@@ -169,5 +172,6 @@ Public Module PrintExtension
                                      End Sub
             pd.Print()
         End Using
-    End Sub
+        Return True
+    End Function
 End Module
