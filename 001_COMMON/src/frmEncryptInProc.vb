@@ -57,8 +57,12 @@ Public Class frmEncryptInProc
     End Sub
 
     Private Sub bw1_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bw1.RunWorkerCompleted
-        ' When iExType is 1 the completion dialog is skipped. This form closes either way.
-        If iExType <> 1 Then
+        ' When iExType is 1 or the encryption fails the completion dialog is skipped. This form closes either way.
+        If e.Error IsNot Nothing Then
+            MessageBox.Show(e.Error.Message)
+        ElseIf Not CBool(e.Result) Then
+            MessageBox.Show("There was an error encrypting the file.", "E R R O R", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        ElseIf iExType <> 1 Then
             frmComp.setsNewFileName = sNewFileName
             frmComp.DES = _DES
             frmComp.ShowDialog()
@@ -72,7 +76,7 @@ Public Class frmEncryptInProc
 
         worker = CType(sender, BackgroundWorker)
 
-        Call classEncryptor.Encrypt(sFilePath, sNewFileName, worker)
+        e.Result = classEncryptor.Encrypt(sFilePath, sNewFileName, worker)
     End Sub
 
     Private Sub BackgroundWorker1_ProgressChanged(ByVal sender As Object, ByVal e As ProgressChangedEventArgs) Handles bw1.ProgressChanged
