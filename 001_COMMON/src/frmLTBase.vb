@@ -23,7 +23,9 @@ Public Class frmLTBase
             Me.Dock = DockStyle.Fill
 
             'Disable MDI Parent Menu Strip.
-            Me.MdiParent.MainMenuStrip.Enabled = False
+            If Me.MdiParent IsNot Nothing Then
+                Me.MdiParent.MainMenuStrip.Enabled = False
+            End If
 
             ' Set the Mode.
             Select Case classDESApp.mode
