@@ -63,7 +63,7 @@ Public Class frmProbLocation
                 Case classCensusData.locationType.County
                     If Me.State.Length > 0 Then
                         lblSelectedLoc.Text = "Counties in State '" & Me.State & "'"
-                    ElseIf Me.State.Length = 0 And Me.MSA <> "" Then
+                    ElseIf Me.State.Length = 0 And Me.MSA <> "" And Me.MSA <> "00000" Then
                         lblSelectedLoc.Text = "Counties in MSA/MD '" & Me.MSA & "'"
                     Else
                         lblSelectedLoc.Text = "All States"
