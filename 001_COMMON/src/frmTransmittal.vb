@@ -108,7 +108,7 @@ Public Class frmTransmittal
         ElseIf bGood = (e.KeyChar = ChrW(Keys.Back)) Then
             ' Is BackSpace.
             FormChanged = True
-        ElseIf bGood = (e.KeyChar = ChrW(Keys.Delete)) Then
+        ElseIf bGood = (e.KeyChar = ChrW(127)) Then
             FormChanged = True
         Else
             Beep()
@@ -301,7 +301,11 @@ Public Class frmTransmittal
                                                 tempTS.RID & "-" & tempTS.agencyCode & "-" & tempTS.year & "." & Environment.NewLine & Environment.NewLine & _
                                                 "If you have changed the Activity Year, it will be necessary to perform a" & Environment.NewLine & _
                                                 "batch edit prior to exporting to the Federal Reserve Board." & Environment.NewLine & _
-                                                "Are you sure you want to save this Transmittal Sheet?", "W A R N I N G", MessageBoxButtons.YesNo, MessageBoxIcon.Warning) = Windows.Forms.DialogResult.No Then Exit Sub
+                                                "Are you sure you want to save this Transmittal Sheet?", "W A R N I N G", MessageBoxButtons.YesNo, MessageBoxIcon.Warning) = Windows.Forms.DialogResult.No Then
+                                TS = oldTS
+                                saveAborted = True
+                                Exit Sub
+                            End If
 
                             ' Only an activity-year change marks all loans of the submission
                             ' incomplete; the message above asks for a batch edit before export in
@@ -387,6 +391,7 @@ Public Class frmTransmittal
 
         If Not classDESApp.submission.EditTS(tempTS) Then
             MessageBox.Show("Edit check encountered a problem.", "E R R O R", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            editComplete = False
             Exit Sub       'problem with the edit check
         End If
 
