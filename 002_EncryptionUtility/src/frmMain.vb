@@ -54,7 +54,7 @@ Public Class frmMain
         reader = New StreamReader(dataFileStream)
         ' Padding to 380 characters keeps every fixed-position Substring below (highest end is
         ' 302) from throwing on a short header line.
-        checkLine = reader.ReadLine.PadRight(380)
+        checkLine = (reader.ReadLine & "").PadRight(380)
 
         ' Length is read before Close, because Length on a closed FileStream throws. The size is
         ' used only to size the progress bar.
@@ -155,14 +155,19 @@ Public Class frmMain
 
         ' The worker is passed in so Encrypt can report progress. Each report advances the bar one
         ' step.
-        If Not classEncryptor.Encrypt(fileName, newFileName, bw) Then MessageBox.Show("There was an error encrypting the file.", "E R R O R", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        e.Result = classEncryptor.Encrypt(fileName, newFileName, bw)
+        If Not CBool(e.Result) Then MessageBox.Show("There was an error encrypting the file.", "E R R O R", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
     End Sub
 
     Private Sub BackgroundWorker1_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker1.RunWorkerCompleted
 
         ' ShowDialog blocks, so the inputs are unlocked only after the summary dialog is closed.
-        frmComplete.ShowDialog(Me)
+        If e.Error IsNot Nothing Then
+            MessageBox.Show("There was an error encrypting the file.", "E R R O R", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        ElseIf CBool(e.Result) Then
+            frmComplete.ShowDialog(Me)
+        End If
 
         tsStatusLbl.Text = "Ready"
         ToolStripProgressBar1.Value = 0

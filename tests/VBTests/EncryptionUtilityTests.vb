@@ -42,6 +42,8 @@ Public Class EncryptionUtilityTests
         Assert.AreEqual({"You must specify a file to encrypt."}, Begin("", DialogResult.OK))
         StringAssert.StartsWith("This utility can only be used for 2008,", Begin(DatFile("a.dat", 0, "1", 25, "2023"), DialogResult.OK).Single())
         Assert.AreEqual({"The file selected does not seem to be a valid submission file."}, Begin(DatFile("b.dat", 0, "7", 25, "2015"), DialogResult.OK))
+        IO.File.WriteAllText(Path.Combine(folder, "empty.dat"), "")
+        StringAssert.StartsWith("This utility can only be used for 2008,", Begin(Path.Combine(folder, "empty.dat"), DialogResult.OK).Single())
     End Sub
 
     <Test>
