@@ -197,7 +197,7 @@ namespace LANVARIO.Map
                         // in place.
                         if (CustomLabelHelper.Instance.StateOfForm.DataFileDisplay != "radioBtnUserDefineAssessment")
                         {
-                            // NOTE: If 'Data File Item:' was previously selected and the user selects a Census data item then we need to remove the Assessment Area map... BUG 5128
+                            // NOTE: If 'Data File Item:' was previously selected and the user selects a Census data item then we need to remove the Assessment Area map...
                             if (!this.IsPremiumBranchLocationMapSession && !this.IsPremiumTimeScaleMapSession)
                             {
                                 //----Saving Grid opened session
