@@ -25,7 +25,8 @@ Public Class frmProbLocation
         End Get
         Set(ByVal Value As String)
             Me._state = Value
-            ' Any casing of "NA" is stored as "00", which the MSA list treats as no state filter.
+            ' Any casing of "NA" is stored as "00", which the MSA and county lists treat as no state
+            ' filter.
             If Me._state.ToUpper = "NA" Then Me._state = "00"
         End Set
     End Property
@@ -61,15 +62,15 @@ Public Class frmProbLocation
                     End If
 
                 Case classCensusData.locationType.County
-                    If Me.State.Length > 0 Then
+                    If Me.State.Length > 0 And Me.State <> "00" Then
                         lblSelectedLoc.Text = "Counties in State '" & Me.State & "'"
-                    ElseIf Me.State.Length = 0 And Me.MSA <> "" And Me.MSA <> "00000" Then
+                    ElseIf (Me.State.Length = 0 Or Me.State = "00") And Me.MSA <> "" And Me.MSA <> "00000" Then
                         lblSelectedLoc.Text = "Counties in MSA/MD '" & Me.MSA & "'"
                     Else
                         lblSelectedLoc.Text = "All States"
                     End If
                     Me.Text = "County Code Choice List"
-                    If Me.State.Length > 0 And Me.MSA.Length > 0 And Me.MSA <> "00000" Then
+                    If Me.State.Length > 0 And Me.State <> "00" And Me.MSA.Length > 0 And Me.MSA <> "00000" Then
                         lblSelectedLoc.Text &= " and MSA/MD '" & Me.MSA & "'"
                         ' If a state and MSA pair matches no counties, the list falls back to
                         ' every county in the state. The label is reset to match.
@@ -78,7 +79,7 @@ Public Class frmProbLocation
                             lblSelectedLoc.Text = "Counties in State '" & Me.State & "'"
                             locList = census.GetCountiesByState(Me.State)
                         End If
-                    ElseIf Me.State.Length = 0 And Me.MSA.Length > 0 And Me.MSA <> "00000" Then
+                    ElseIf (Me.State.Length = 0 Or Me.State = "00") And Me.MSA.Length > 0 And Me.MSA <> "00000" Then
                         locList = census.GetCountiesByMSA(Me.MSA)
                     Else
                         locList = census.GetCountiesByState(Me.State)

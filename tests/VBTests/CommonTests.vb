@@ -43,7 +43,7 @@ Public Class CommonTests
         cn.Close()
     End Function
 
-    <Test>
+    <Test, Apartment(Threading.ApartmentState.STA)>
     Public Sub CensusData_ReadsRowsOfTheSubmissionsCensusYear()
         NewSubmission("First Bank")
         Execute("census/census22.sdf", "INSERT INTO State VALUES (?, ?)", "06", "California")
@@ -51,6 +51,13 @@ Public Class CommonTests
 
         Assert.AreEqual({"06 - California"}, New classCensusData().GetAllStates())
         Assert.AreEqual("Alameda County;36084;Oakland, CA", classCensusData.GetCountyandMSA("06", "001"))
+
+        ' A state of NA filters nothing, so the county list holds the MSA's counties.
+        classCensusData.locType = classCensusData.locationType.County
+        Using f As New frmProbLocation With {.State = "NA", .MSA = "36084"}
+            f.Show()
+            Assert.AreEqual({"001  06  Alameda County,  California"}, f.lstLocation.Items.Cast(Of String)().ToArray())
+        End Using
     End Sub
 
     <Test>
