@@ -302,6 +302,9 @@ namespace LANVARIO.Map.Manager
             ILabelSourceFilter filter = LabelSourceFilterFactory.FilterByTable(table);
 
             //Apply filter to the sources of the label layer
+            // Matches are removed after the walk, as removing one would change the sources being
+            // enumerated.
+            ArrayList matches = new ArrayList();
             System.Collections.IEnumerator labelSourceEnumerator = labelLayer.Sources.GetEnumerator(filter);
             while (labelSourceEnumerator.MoveNext())
             {
@@ -310,9 +313,13 @@ namespace LANVARIO.Map.Manager
                 {
                     if (String.Compare(ls.Name, labelName, true) == 0)
                     {
-                        labelLayer.Sources.Remove(ls);
+                        matches.Add(ls);
                     }
                 }
+            }
+            foreach (LabelSource match in matches)
+            {
+                labelLayer.Sources.Remove(match);
             }
 
             //create a new label source
