@@ -229,8 +229,9 @@ namespace LANVARIO.Map.Manager
                                 _pointRangeTheme.Bins[0].Min = 0;
                                 _pointRangeTheme.Bins[0].Max = 0;
                             }
-                            // The bins were edited by hand, so the theme is recomputed before it
-                            // is added to the layer.
+                            // The bins were edited by hand, so the theme takes them as custom
+                            // ranges, which recomputing keeps, before it is added to the layer.
+                            _pointRangeTheme.Distribution = DistributionMethod.CustomRanges;
                             _pointRangeTheme.RecomputeBins();
                             _pointRangeTheme.RecomputeStyles();
                             _pointRangeTheme.Recompute();
