@@ -2077,7 +2077,7 @@ namespace LANVARIO.Map.Manager
 
 				DataTable dt = null;
 				//This method is global to Admin and Other users. 
-				dt = SQLDBManager.Instance.GetUserSettings(MapControl.CurrentUser.Id, string.Empty);
+				dt = SQLDBManager.Instance.GetUserSettings(MapState.CurrentUser.Id, string.Empty);
 
 				if (dt != null)
 				{
