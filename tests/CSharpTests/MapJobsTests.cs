@@ -147,6 +147,45 @@ namespace CSharpTests
                 ThemeManager.Instance.ShowPie("Tract", AreaType.Tract, table, false);
                 Assert.That(ThemeManager.Instance.GetPieTheme.Categories.Count, Is.EqualTo(2));
                 Assert.That(ThemeManager.Instance.GetPieTheme.Size.Width, Is.EqualTo(0.5));
+
+                // Each applied pie dialog takes its preview legend off the map again.
+                int legends = map.Map.Map.Legends.Count;
+                ThemeManager.Instance.ShowModifyPieThemeDlg(false);
+                ThemeManager.Instance.ShowPie("Tract", AreaType.Tract, table, false);
+                ThemeManager.Instance.ShowModifyPieThemeDlg(false);
+                Assert.That(map.Map.Map.Legends.Count, Is.EqualTo(legends - 1));
+
+                // Restore Defaults puts the default title on the preview frame.
+                ThemeManager.Instance._DefaultPieFrameThemeSettings = new LegendsFrameThemeSettings { Title = "Default pie" };
+                string title = null;
+                ModifyPieTheme dialog = ThemeManager.Instance.modifyPieThemeDlg;
+                dialog.Shown += (sender, e) =>
+                {
+                    // The button is on the legend tab, which the user opens first (its repaint once
+                    // recursed until the stack overflowed).
+                    System.Windows.Forms.Control button = dialog.Controls.Find("buttonDefaults", true)[0];
+                    System.Windows.Forms.Control page = button;
+                    while (!(page is System.Windows.Forms.TabPage))
+                    {
+                        page = page.Parent;
+                    }
+                    ((System.Windows.Forms.TabControl)page.Parent).SelectedTab = (System.Windows.Forms.TabPage)page;
+                    ((System.Windows.Forms.Button)button).PerformClick();
+                    title = dialog.Controls.Find("textBoxTitle", true)[0].Text;
+                    dialog.Close();
+                };
+                ThemeManager.Instance.ShowModifyPieThemeDlg(true);
+                Assert.That(title, Is.EqualTo("Default pie"));
+                ThemeManager.Instance._DefaultPieFrameThemeSettings = null;
+
+                // A seventh slice takes the palette's first colour again.
+                foreach (string column in new[] { "C3", "C4", "C5", "C6", "C7" })
+                {
+                    table.Columns.Add(column, typeof(double));
+                }
+                ThemeManager.Instance.ShowPie("Tract", AreaType.Tract, table, false);
+                MapInfo.Mapping.Thematics.PieTheme pie = ThemeManager.Instance.GetPieTheme;
+                Assert.That(((MapInfo.Styles.SimpleInterior)pie.Categories[6].FillStyle).ForeColor, Is.EqualTo(((MapInfo.Styles.SimpleInterior)pie.Categories[0].FillStyle).ForeColor));
             }
         }
 

@@ -59,8 +59,8 @@ namespace LANVARIO.Map.Controls
             if (legendControlPreview.Legend == null)
             {
                 // Without a preview legend, a 5 by 5 legend is created in the map's legend
-                // collection and given to the preview.
-                legend = _map.Legends.CreateLegend(new Size(5, 5));
+                // collection and given to the preview. FormClose removes it again.
+                legend = _legend = _map.Legends.CreateLegend(new Size(5, 5));
             }
 
             if (legend != null)
@@ -69,14 +69,14 @@ namespace LANVARIO.Map.Controls
             }
 
             // With no stored fill styles, or fewer than there are categories, every category gets
-            // the default solid palette. The palette holds six colours, so more than six
-            // categories throws here.
+            // the default solid palette. The palette holds six colours, which repeat from the
+            // seventh category on.
             if ((ThemeManager.Instance.ThemePieFillStyle == null))
             {
                 for (int i = 0; i < theme.Categories.Count; i++)
                 {
                     // pattern 2 is a solid fill
-                    SimpleInterior simpleInterior = new SimpleInterior(2, _DefaultTheme[i], _DefaultTheme[i], false);
+                    SimpleInterior simpleInterior = new SimpleInterior(2, _DefaultTheme[i % _DefaultTheme.Length], _DefaultTheme[i % _DefaultTheme.Length], false);
                     theme.Categories[i].FillStyle = simpleInterior;
                 }
             }
@@ -84,7 +84,7 @@ namespace LANVARIO.Map.Controls
             {
                 for (int i = 0; i < theme.Categories.Count; i++)
                 {
-                    SimpleInterior simpleInterior = new SimpleInterior(2, _DefaultTheme[i], _DefaultTheme[i], false);
+                    SimpleInterior simpleInterior = new SimpleInterior(2, _DefaultTheme[i % _DefaultTheme.Length], _DefaultTheme[i % _DefaultTheme.Length], false);
                     theme.Categories[i].FillStyle = simpleInterior;
                 }
             }
@@ -256,7 +256,20 @@ namespace LANVARIO.Map.Controls
         }
         private void ModifyPieTheme_Invalidated(object sender, InvalidateEventArgs e)
         {
-            this.ModifyPieTheme_Boarder_CheckedChanged(sender, null);
+            // The refresh below invalidates the legend settings control with its children, this
+            // border sample among them, which under Mono raises this event again; that nested
+            // raise is skipped so the refresh does not recurse until the stack overflows.
+            if (_refreshingBorderSample)
+                return;
+            _refreshingBorderSample = true;
+            try
+            {
+                this.ModifyPieTheme_Boarder_CheckedChanged(sender, null);
+            }
+            finally
+            {
+                _refreshingBorderSample = false;
+            }
         }
         void ModifyPieTheme_FormClosing(object sender, FormClosingEventArgs e)
         {
@@ -364,14 +377,14 @@ namespace LANVARIO.Map.Controls
         /// </summary>
         private void btnRestoreDefault_Click(object sender, EventArgs e)
         {
-            // A null default leaves the frame and controls unchanged, because ApplySettings checks
-            // for null.
-            ApplySettings(ThemeManager.Instance._DefaultPieFrameThemeSettings);
             // Existing frames are removed before the new one is inserted, so the preview never
             // shows two pie frames.
             legendControlPreview.Legend.Frames.Clear();
             _frame = CreatePieTheme(legendControlPreview.Legend);
             modifyThemeLegendControl.Setup(_frame);
+            // The defaults go to the new frame. A null default leaves the frame and controls
+            // unchanged, because ApplySettings checks for null.
+            ApplySettings(ThemeManager.Instance._DefaultPieFrameThemeSettings);
         }
 
         /// <summary>
@@ -488,6 +501,7 @@ namespace LANVARIO.Map.Controls
 
             //close out legend
             legendControlPreview.Legend = null;
+            this.ModifyPieThemeDlg_Closed(null, null);
         }
         public void ShowPieChartDialog(bool isShow)
         {
@@ -541,7 +555,7 @@ namespace LANVARIO.Map.Controls
                 {
                     Legend legend = null;
 
-                        legend = _map.Legends.CreateLegend(new Size(5, 5));
+                        legend = _legend = _map.Legends.CreateLegend(new Size(5, 5));
                     
                     if (legend != null)
                     {
@@ -593,15 +607,19 @@ namespace LANVARIO.Map.Controls
                     ApplyModifyPieTheme(null);
                 }
             }
-            catch
+            catch (Exception ex)
             {
-                // After any failure, a new legend is created without checking for an existing one.
-                // The dialog is shown whatever isShow was.
+                ExceptionPolicy.HandleException(ex, "ExceptionPolicy");
+                // A silent apply stops here. Otherwise the preview is rebuilt on a new legend, in
+                // place of the one held so far, and the dialog is shown.
+                if (!isShow)
+                    return;
                 try
                 {
                     Legend legend = null;
+                    this.ModifyPieThemeDlg_Closed(null, null);
 
-                        legend = _map.Legends.CreateLegend(new Size(5, 5));
+                        legend = _legend = _map.Legends.CreateLegend(new Size(5, 5));
 
                     if (legend != null)
                     {
@@ -630,14 +648,16 @@ namespace LANVARIO.Map.Controls
                     modifyThemeLegendControl.Setup(_frame);
                     ShowDialog();
                 }
-                catch
+                catch (Exception inner)
                 {
+                    ExceptionPolicy.HandleException(inner, "ExceptionPolicy");
                 }
             }
         }
         public void InitThemeColors()
         {
-            // The palette is fixed at six colours. The constructor indexes it by category number.
+            // The palette is fixed at six colours. The constructor indexes it by category number,
+            // modulo six.
             _DefaultTheme = new Color[6];
             // Each FillColorN is read as decimal "r,g,b". For example, "255,0,0" gives opaque red.
             // Parts after the third are ignored. Fewer parts throw IndexOutOfRangeException, and
@@ -1193,6 +1213,7 @@ namespace LANVARIO.Map.Controls
 
         MapInfo.Mapping.Map _map;
         Legend _legend;
+        bool _refreshingBorderSample;
         /// <summary>
         /// This is the working clone edited by the controls.
         /// </summary>
