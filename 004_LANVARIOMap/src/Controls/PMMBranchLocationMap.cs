@@ -396,6 +396,8 @@ namespace LANVARIO.Map.Controls
             try
             {
                 string layerLabelCustomFileName = String.Empty;
+                // The file layer name of each branch row of the merged branch table, in row order.
+                List<string> branchFileNames = new List<string>();
                 // BranchLocations is replaced on every draw, so the report reflects only the
                 // latest run.
                 ThemeManager.Instance.MapControl.BranchLocations = new List<LANVARIO.Map.Entities.BranchLocation>();
@@ -494,7 +496,7 @@ namespace LANVARIO.Map.Controls
                     {
                         string newFile = AddCustomCoordinateFile.RemoveSpecialCharacters(branchFile.Key.TrimEnd()); 
                         // This name must match the one built in btnClearAll_Click. After the loop
-                        // it holds the last file's layer name, which GetLMITract receives.
+                        // it holds the last file's layer name.
                         layerLabelCustomFileName = "CustCoordLayer_" + newFile;
                         FeatureLayer branchLocationLayer = ThemeManager.Instance.MapControl.Map.Map.Layers[layerLabelCustomFileName] as FeatureLayer;
                         ThemeManager.Instance.MapControl.WaitForResponse();
@@ -542,7 +544,8 @@ namespace LANVARIO.Map.Controls
                             cmdtemp.Dispose();
 
                             cmdtemp2.CommandText = "insert into " + newNativeTable.Alias + "(Name,obj,ToolTip,STATE,MSA,COUNTY,CENSUSTRAC,TRCT_INCM_CATG)    SELECT  Name,obj,ToolTip,STATE,MSA,COUNTY,CENSUSTRAC  ,TRCT_INCM_CATG from " + layerLabelCustomFileName;  
-                            cmdtemp2.ExecuteNonQuery();
+                            // Each inserted branch row is listed with the name of the file's layer.
+                            branchFileNames.AddRange(Enumerable.Repeat(branchLocationLayer.Name, cmdtemp2.ExecuteNonQuery()));
 
                             cmdtemp2.CommandText = "SELECT  *  from " + newNativeTable.Alias;
                             rfcBranchFeatureCollection = cmdtemp2.ExecuteFeatureCollection();
@@ -567,7 +570,7 @@ namespace LANVARIO.Map.Controls
                     if (adoDataTable != null && count > 0 && rfcBufferFeatureCollection.Count > 0 && rfcBranchFeatureCollection.Count > 0)
                     {
                         //Retrieve LMI census tracts for redlining data layer and save as branch circle layer 
-                        GetLMITract(AreaType.Tract, adoDataTable, layerLabelCustomFileName, myVal, rfcBufferFeatureCollection, rfcBranchFeatureCollection);
+                        GetLMITract(AreaType.Tract, adoDataTable, branchFileNames, myVal, rfcBufferFeatureCollection, rfcBranchFeatureCollection);
                     }
 
                     ThemeManager.Instance.MapControl.SetProgressBarValue(90);
@@ -669,11 +672,11 @@ namespace LANVARIO.Map.Controls
         /// </summary>
         /// <param name="areaType"></param>
         /// <param name="dataTable"></param>
-        /// <param name="branchlayeralias"></param>
+        /// <param name="branchFileNames">the file layer name of each branch row</param>
         /// <param name="radius"></param>
         /// <param name="bufferFeatureCollection"></param>
         /// <param name="branchFeatureCollection"></param>
-        public string GetLMITract(AreaType areaType, DataTable dataTable, string branchlayeralias, double radius, IResultSetFeatureCollection bufferFeatureCollection, IResultSetFeatureCollection branchFeatureCollection)
+        public string GetLMITract(AreaType areaType, DataTable dataTable, IList<string> branchFileNames, double radius, IResultSetFeatureCollection bufferFeatureCollection, IResultSetFeatureCollection branchFeatureCollection)
         {
             Logger.Write(string.Format("{0}.{1}", System.Reflection.MethodInfo.GetCurrentMethod().ReflectedType, System.Reflection.MethodInfo.GetCurrentMethod()));
 
@@ -712,7 +715,6 @@ namespace LANVARIO.Map.Controls
 
                 //Open buffer and branch layer tables and fetch all buffers radius circle 
 
-                FeatureLayer lyrBranchLocation = ThemeManager.Instance.MapControl.Map.Map.Layers[branchlayeralias] as FeatureLayer;
                 FeatureLayer lyrBranchLocationRadius = ThemeManager.Instance.MapControl.Map.Map.Layers["BranchLocationMapRadius"] as FeatureLayer;
 
                 LANVARIO.Map.Entities.BranchLocation branchLocation = null;
@@ -797,7 +799,7 @@ namespace LANVARIO.Map.Controls
                         {
                             feaBranch = branchFeatureCollection[i];
 
-                            branchLocation.FileName = lyrBranchLocation.Name;
+                            branchLocation.FileName = branchFileNames[i];
                             income = GetIncomeCategoryofNearestLMICensusTract(result.ToArray().Length == 0 ? string.Empty : result.ToArray()[0][0].ToString(), dataTable);
                             branchLocation.BranchName = feaBranch["Name"].ToString().Trim();
                             // FIPSCode is state, county and tract concatenated. For example, "06",
@@ -857,7 +859,7 @@ namespace LANVARIO.Map.Controls
                             branchLocation.County = feaBranch[feaBranch.Columns["COUNTY"].ToString()].ToString();
                             branchLocation.MSA = feaBranch[feaBranch.Columns["MSA"].ToString()].ToString();
 
-                            branchLocation.FileName = lyrBranchLocation.Name;
+                            branchLocation.FileName = branchFileNames[i];
                             branchLocation.BranchName = feaBranch["Name"].ToString().Trim();
                             branchLocation.TotalPopulationofLMITractswithinRadius = "--";
                             branchLocation.NearestLMICensusTract = "None";
