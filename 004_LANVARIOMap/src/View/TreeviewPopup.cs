@@ -91,14 +91,14 @@ namespace LANVARIO.Map.View
                     // The layer lookup table is emptied on every close, even when there is no
                     // snapshot to restore.
                     LANVARIO.Map.Entities.MapState.MapLayerControl_LookupTable.Clear();
-                    // An empty snapshot leaves the current tree in place, so closing before the
-                    // popup was ever shown, or with no checkbox nodes, keeps the edits.
-                    if (this.cloneTree.Count > 0)
+                    // A snapshot without checkbox roots leaves the current tree in place, so
+                    // closing before the popup was ever shown, or with no checkbox nodes, keeps
+                    // the edits.
+                    if (System.Linq.Enumerable.Any<LANVARIO.Map.Controls.TriStateTreeNode>(this.cloneTree, (LANVARIO.Map.Controls.TriStateTreeNode node) => node.CheckboxVisible))
                     {
                         this.Tree.Nodes.Clear();
-                        // Restores the checkbox roots captured when the popup became visible;
-                        // roots without a visible checkbox are not in the snapshot and disappear
-                        // here.
+                        // Restores the checkbox roots captured when the popup became visible,
+                        // with the roots without a visible checkbox between them as they were.
                         this.Tree.Nodes.AddRange(this.cloneTree.ToArray());
                     }
                     this.Hide();
@@ -198,6 +198,12 @@ namespace LANVARIO.Map.View
                                 triStateTreeNode.Checked = node.Checked;
                                 triStateTreeNode.IsContainer = node.IsContainer;
                                 this.cloneTree.Add(triStateTreeNode);
+                            }
+                            else
+                            {
+                                // A root without a checkbox has no check to restore and is kept
+                                // itself.
+                                this.cloneTree.Add(node);
                             }
                         });
                     }
